@@ -1,0 +1,46 @@
+Module Math_Defs
+    ''' <summary>
+    ''' Nothing until a ReDim sizes it.
+    ''' </summary>
+    Public fitcurve() As Double
+    Public Calc_Counter As Byte
+
+
+    'used by integration
+    Public Const MaxNoCalcs As Byte = 32
+
+    Public Type_of_Fit As Integer
+
+    'peak pos array used by PeakFind
+    Public peak_pos(256) As Integer
+
+    ''' <summary>
+    ''' The upper bound of 32 gives 33 slots (0 to 32), one more than MaxNoCalcs. No CALC_ code is
+    ''' 0, so an empty slot matches no calculation.
+    ''' </summary>
+    Public Calc_Table(32) As Byte
+
+    Public Const CALC_SSG As Byte = 1
+    Public Const CALC_DSG As Byte = 2
+    Public Const CALC_SBN As Byte = 3
+    Public Const CALC_SAA As Byte = 4
+    Public Const CALC_FFF As Byte = 5
+    Public Const CALC_COR As Byte = 6
+    Public Const CALC_DIF As Byte = 7
+    Public Const CALC_ITG As Byte = 8
+    Public Const CALC_GEN As Byte = 9
+    Public Const CALC_FFT As Byte = 10
+    Public Const CALC_CMP As Byte = 11
+    Public Const CALC_BAG As Byte = 12
+    Public Const CALC_DSM As Byte = 13
+    Public Const CALC_POL As Byte = 14
+    Public Const CALC_GUI As Byte = 15
+    Public Const CALC_POR As Byte = 16
+    Public Const CALC_INV As Byte = 17
+    Public Const CALC_EXP As Byte = 18
+    Public Const CALC_ITP As Byte = 19
+    Public Const CALC_INT As Byte = 20
+    Public Const CALC_LNF As Byte = 21
+    Public Const CALC_PKF As Byte = 22
+
+End Module

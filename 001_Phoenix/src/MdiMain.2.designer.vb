@@ -1,0 +1,52 @@
+Partial Class MdiMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TSMI_File As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSMI_Settings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSMI_Display As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSMI_Tools As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSMI_Window As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSMI_Help As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSMI_Acquire As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FileOpenDAQ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FileSaveAs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FileSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_FilePrint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FileSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_FileExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Acqu_Break As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Acqu_Cont As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Acqu_Repeat As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Acqu_Start As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_AcquSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_Acqu_RestartButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_AcquSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_Acqu_EraseEgy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Acqu_ErasePos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_Disp_ColStyle As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_IntRateMeter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_IntADCRate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_IntPOSRate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_IntEGYRate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_DispSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_Disp_Markers As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Disp_StatusBar As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_DispSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_Disp_LinLog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Disp_Zoom As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_DispSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_Disp_OnLineData As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_DataFit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FitLinearLine As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FitSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_FitErrorPeak As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FitGaussianPeak As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FitGaussLorentz As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_ToolsSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_SimpleMath As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Smoothing As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_FitLaplacePeak As System.Windows.Forms.ToolStripMenuItem
+End Class

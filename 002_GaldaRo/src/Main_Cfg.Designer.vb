@@ -1,0 +1,64 @@
+Partial Class Main_Cfg
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PrintSetupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TestingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ADCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DDOToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DDOToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ETHToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FWDownlaodToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResetMemoryToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResetHardwareToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents StatusBarToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DAQStatusToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents USBStatusToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SearchForHelpOnToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GBox_HW As System.Windows.Forms.GroupBox
+    Friend WithEvents ChkBox_Mux As System.Windows.Forms.CheckBox
+    Friend WithEvents GBox_DeadTime As System.Windows.Forms.GroupBox
+    Friend WithEvents lbl_deadtime As System.Windows.Forms.Label
+    Friend WithEvents HSC_deadtime As System.Windows.Forms.HScrollBar
+    Friend WithEvents GBox_Memory As System.Windows.Forms.GroupBox
+    Friend WithEvents RBut_Mem2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RBut_Mem1 As System.Windows.Forms.RadioButton
+    Friend WithEvents GBox_ExtRM As System.Windows.Forms.GroupBox
+    Friend WithEvents RBut_ExtRM2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RBut_ExtRM1 As System.Windows.Forms.RadioButton
+    Friend WithEvents GBox_Clock As System.Windows.Forms.GroupBox
+    Friend WithEvents ChkBox_Clock As System.Windows.Forms.CheckBox
+    Friend WithEvents HSC_Sensitive As System.Windows.Forms.HScrollBar
+    Friend WithEvents lbl_title1 As System.Windows.Forms.Label
+    Friend WithEvents GBox_HVM As System.Windows.Forms.GroupBox
+    Friend WithEvents ChkBox_CtrlOff As System.Windows.Forms.CheckBox
+    Friend WithEvents lbl_Sensitive As System.Windows.Forms.Label
+    Friend WithEvents HSc_HVM_Max As System.Windows.Forms.HScrollBar
+    Friend WithEvents lbl_hv_max As System.Windows.Forms.Label
+    Friend WithEvents lbl_hv_step As System.Windows.Forms.Label
+    Friend WithEvents lbl_step_size As System.Windows.Forms.Label
+    Friend WithEvents lbl_hvm_max As System.Windows.Forms.Label
+    Friend WithEvents TSM_File As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TestsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Tools As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Show As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Help As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_File_LoadConfig As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_File_SaveConfig As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_FilePrint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSM_FileExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Test_ADC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Test_ADO As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Test_DDO As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Test_ETH As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSM_Tools_ChgPWD As System.Windows.Forms.ToolStripMenuItem
+
+End Class
