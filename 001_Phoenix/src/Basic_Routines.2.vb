@@ -6,7 +6,6 @@ Partial Module Basic_Routines
 
     'data structure for DAQ parameter table  ReadBack
 
-    Public raw_data()() As Int32
 
     Private Sub SaveMulti_DAQ()
 

@@ -4,7 +4,6 @@ Imports System.Runtime.InteropServices
 
 Partial Module Basic_Routines
 
-    Public raw_data()() As Int32
 
 #Region "Set/ Delete Markers"
 

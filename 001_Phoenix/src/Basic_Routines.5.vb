@@ -501,7 +501,7 @@ Partial Module Basic_Routines
     ''' DEV_FLG must be True, or USBMsg_NoHW is returned before the pipe is touched. An OUT transfer
     ''' returns USBMsg_Ok. An IN transfer returns the received bytes as hex text.
     ''' </summary>
-    Public Function USB_Ctrl_Trans(ByRef CmdStrg As String, ByVal in_data As String) As String
+    Public Function USB_Ctrl_Trans(ByRef CmdStrg As String, Optional ByVal in_data As String = "") As String
         'This function transfers the control message CmdStrg through the CtrlPipe. Second argument 
         '  is the optional message in case of CTRL-OUT transfer. Return value is the return message 
         '   from the last CTRL-IN transfer

@@ -490,7 +490,6 @@ Partial Module Basic_Routines
     End Function
 #End Region
 #Region "DAQ-Data"
-    Public raw_data()() As Integer  'internal buffer for raw-data, index 0 is always unused
     Public Sub DummyData_Erase(Data_Sel As Byte)
         'only used in DEV_FLG = FALSE
         'called when DAQ is started

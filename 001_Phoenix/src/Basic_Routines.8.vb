@@ -25,6 +25,57 @@ Partial Module Basic_Routines
         Dim data_typ As Byte
     End Structure
 
+    Public Enum daq_num_enum As Byte
+        no_daq_mode = 0
+        cha1_egy = 1
+        cha1_pos = 2
+        cha3_egy = 3
+        cha3_pos = 4
+    End Enum
+
+    ''' <summary>
+    ''' Units of the marker labels (mark_mode), as Marker_Show converts them.
+    ''' </summary>
+    Public Enum Marker_Text
+        channel = 0
+        Q_value = 1
+        chord_dist = 2
+        x_dist = 3
+        angle = 4
+        energy = 5
+        energy_nm = 6
+        angle_mR = 7
+    End Enum
+
+    Public Enum Det_Typ As Byte
+        Plot_Window = 0
+    End Enum
+
+    ''' <summary>
+    ''' Multiple-DAQ states in which the spectra are fetched with the 400121DE request.
+    ''' </summary>
+    Public Enum Daq_State As Byte
+        a_DAQ = 18
+        b_DAQ = 20
+        Inject = 24
+    End Enum
+
+    Public Enum Detector As Byte
+        Energy_CH1 = 1
+        POS_CH1 = 2
+        Energy_CH2 = 3
+    End Enum
+
+    Public Enum PenStyle
+        PS_SOLID = 0
+    End Enum
+
+    Public Const CHN_PHA As Byte = 1
+    Public Const CHN_POS As Byte = 2
+    Public Const CHN_DT1 As Byte = 3
+    Public Const CHN_DT2 As Byte = 4
+    Public Const MAX_FRAMES As Integer = 255
+
     ''' <summary>
     ''' Reads the clock, dead-time, PWM/HV, HV-control and external rate-meter registers in turn. It
     ''' sets the global flags and menu state and warns on each invalid reply.

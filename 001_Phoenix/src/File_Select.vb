@@ -151,7 +151,7 @@ Public Class File_Select
                 Else
 
                     Dim my_file As New System.IO.StreamReader(FileName)
-                    If fsel_mode = LD_CAL Then
+                    If fsel_mode = OPEN_CLC Then
                         For y_ctr = 1 To 32
                         Next
                     End If
@@ -241,7 +241,7 @@ Public Class File_Select
 
                     txt_Info.Text = String.Empty
 
-                    If fsel_mode = LD_CAL Then
+                    If fsel_mode = OPEN_CLC Then
                         For my_ctr = 1 To 32
                             txt_Info.Text = txt_Info.Text + rd_data + vbCrLf
                         Next
@@ -307,12 +307,12 @@ Public Class File_Select
                 FileName = FileListBox.SelectedItem.ToString
 
                 Select Case fsel_mode
-                    Case LD_DAT, LD_ADD_DAT
+                    Case OPEN_DAQ, OPEN_REF
                         FileExt = "inf"
-                    Case LD_CAL
+                    Case OPEN_CLC
                         FileExt = "hdr"
 
-                    Case LD_MMP
+                    Case OPEN_MMP
                         ' The last three characters are the file's own extension, so the protocol
                         ' file itself is shown.
                         FileExt = Mid(FileName, FileName.Length - 2, 3)
@@ -412,17 +412,17 @@ Public Class File_Select
             tmp_string = Trim(Mid(rd_line, pos_ref + 1, 6))
             If tmp_byte = 1 Then
                 If tmp_string = "Energy" Then
-                    data_typ = EGY1
+                    data_typ = EGY_1
                 End If
                 If tmp_string = "Positi" Then
-                    data_typ = POS1
+                    data_typ = POS_1
                 End If
             ElseIf tmp_byte = 2 Then
                 If tmp_string = "Energy" Then
-                    data_typ = EGY2
+                    data_typ = EGY_2
                 End If
                 If tmp_string = "Positi" Then
-                    data_typ = POS2
+                    data_typ = POS_2
                 End If
             End If
 
@@ -504,7 +504,7 @@ Public Class File_Select
         Catch ex As Exception
             tmp_discr_lims(1) = 1
             tmp_discr_lims(2) = child_property(idx).max_chan
-            If (child_property(idx).data_typ = EGY2) Then
+            If (child_property(idx).data_typ = EGY_2) Then
                 tmp_discr_lims(3) = 1
                 tmp_discr_lims(4) = child_property(idx + 2).max_chan
             End If
@@ -525,10 +525,10 @@ Public Class File_Select
 
         ' The header is read first. data_type stays 0 when the header names no known type.
         GetHeaderInfo(data_type, min_y, tmp_long)
-        ' These tests follow the numeric order of the type constants: codes below EGY2 count as
-        ' PSD1 and codes above POS1 as PSD2.
-        If data_type < EGY2 Then msg_string = " from PSD1"
-        If data_type > POS1 Then msg_string = " from PSD2"
+        ' These tests follow the numeric order of the type constants: codes below EGY_2 count as
+        ' PSD1 and codes above POS_1 as PSD2.
+        If data_type < EGY_2 Then msg_string = " from PSD1"
+        If data_type > POS_1 Then msg_string = " from PSD2"
 
         Try
             Dim mFile As New System.IO.StreamReader(FileName)
@@ -573,8 +573,8 @@ Public Class File_Select
             raw_data(new_win) = dat_data
 
             ' Energy data start with discriminator limits covering all channels.
-            If ((data_type = EGY1) Or _
-                (data_type = EGY2)) Then
+            If ((data_type = EGY_1) Or _
+                (data_type = EGY_2)) Then
                 child_property(new_win).lo_limit = child_property(new_win).min_chan
                 child_property(new_win).up_limit = child_property(new_win).max_chan
             End If
@@ -958,7 +958,7 @@ Public Class File_Select
     ''' <summary>
     ''' Loads a DAQ text file. A first line of -1 starts a PSD1 block that a -2 line ends, and -2
     ''' starts a PSD2 block. Any other first line means plain values without markers, for which the
-    ''' user picks type and source. In LD_ADD_DAT mode the data become the reference data instead of
+    ''' user picks type and source. In OPEN_REF mode the data become the reference data instead of
     ''' a new window.
     ''' </summary>
     Private Sub LoadFileData(ByVal FileName As String)
@@ -976,9 +976,9 @@ Public Class File_Select
                 ' The first of the last three characters gives the type: "run.e01" is energy and
                 ' "run.p01" is position.
                 If UCase(Mid(FileName, FileName.Length - 2, 1)) = "P" Then
-                    data_typ = POS1
+                    data_typ = POS_1
                 ElseIf UCase(Mid(FileName, FileName.Length - 2, 1)) = "E" Then
-                    data_typ = EGY1
+                    data_typ = EGY_1
                 Else
                     MsgBox("Unknown Data Type!" & vbCrLf + "Define 'Data-Typ' and 'Data-Source'" & vbCrLf + "in the next dialog box to proceed!", MsgBoxStyle.Information, " Unknown File Format")
                     ExtDataDef.RB_Src_PSD1.Checked = True
@@ -987,10 +987,10 @@ Public Class File_Select
                     ExtDataDef.GroupBox2.Enabled = False
                     ExtDataDef.ShowDialog()
                     If ExtDataDef.RB_Typ_EGY.Checked Then
-                        data_typ = EGY1
+                        data_typ = EGY_1
                     End If
                     If ExtDataDef.RB_Typ_POS.Checked Then
-                        data_typ = POS1
+                        data_typ = POS_1
                     End If
                 End If
 
@@ -1012,7 +1012,7 @@ Public Class File_Select
                 ' The array is trimmed to indices 0 to channel_ctr; index 0 stays unused.
                 ReDim Preserve dat_data(channel_ctr)
 
-                If fsel_mode = LD_ADD_DAT Then
+                If fsel_mode = OPEN_REF Then
                     ReDim ref_data(channel_ctr)
                     dat_name = FileName
                     ref_data = dat_data
@@ -1048,25 +1048,25 @@ Public Class File_Select
                 msg_str = my_file.ReadLine
                 If CInt(msg_str) = -2 Then
                     If UCase(Mid(FileName, FileName.Length - 2, 1)) = "P" Then
-                        data_typ = POS2
+                        data_typ = POS_2
                     ElseIf UCase(Mid(FileName, FileName.Length - 2, 1)) = "E" Then
-                        data_typ = EGY2
+                        data_typ = EGY_2
                     Else
                         MsgBox("Unknown Data Type!" & vbCrLf + "Define 'Data-Typ' and 'Data-Source'" & vbCrLf + "in the next dialog box to proceed!", MsgBoxStyle.Information, " Unknown File Format")
                         ExtDataDef.RB_Src_PSD2.Checked = True
                         ExtDataDef.GroupBox2.Enabled = False
                         ExtDataDef.ShowDialog()
                         If ExtDataDef.RB_Typ_EGY.Checked Then
-                            data_typ = EGY2
+                            data_typ = EGY_2
                         End If
                         If ExtDataDef.RB_Typ_POS.Checked Then
-                            data_typ = POS2
+                            data_typ = POS_2
                         End If
                     End If
 
                     max_cts = 0
                     tmp_count = 0
-                    ' In LD_ADD_DAT mode no window was created, so new_win is 0 and this block is
+                    ' In OPEN_REF mode no window was created, so new_win is 0 and this block is
                     ' skipped.
                     If new_win Then
                         Do Until msg_str Is Nothing
@@ -1083,7 +1083,7 @@ Public Class File_Select
                         abschluss -= 1
                         ReDim Preserve tmp_data(abschluss)
 
-                        If fsel_mode = LD_ADD_DAT Then
+                        If fsel_mode = OPEN_REF Then
                             ReDim ref_data(abschluss)
                             dat_name = FileName
                             ref_data = tmp_data
@@ -1117,19 +1117,19 @@ Public Class File_Select
                 my_file.Close()
             ElseIf CInt(msg_str) = -2 Then     ' PSD2 (begin byte)
                 If UCase(Mid(FileName, FileName.Length - 2, 1)) = "P" Then
-                    data_typ = POS2
+                    data_typ = POS_2
                 ElseIf UCase(Mid(FileName, FileName.Length - 2, 1)) = "E" Then
-                    data_typ = EGY2
+                    data_typ = EGY_2
                 Else
                     MsgBox("Unknown Data Type!" & vbCrLf + "Define 'Data-Typ' and 'Data-Source'" & vbCrLf + "in the next dialog box to proceed!", MsgBoxStyle.Information, " Unknown File Format")
                     ExtDataDef.RB_Src_PSD2.Checked = True
                     ExtDataDef.GroupBox2.Enabled = False
                     ExtDataDef.ShowDialog()
                     If ExtDataDef.RB_Typ_EGY.Checked Then
-                        data_typ = EGY2
+                        data_typ = EGY_2
                     End If
                     If ExtDataDef.RB_Typ_POS.Checked Then
-                        data_typ = POS2
+                        data_typ = POS_2
                     End If
                 End If
 
@@ -1148,7 +1148,7 @@ Public Class File_Select
                 my_file.Close()
                 abschluss -= 1
                 ReDim Preserve tmp_data(abschluss)
-                If fsel_mode = LD_ADD_DAT Then
+                If fsel_mode = OPEN_REF Then
                     ReDim ref_data(abschluss)
                     dat_name = FileName
                     ref_data = tmp_data
@@ -1181,17 +1181,17 @@ Public Class File_Select
                 ExtDataDef.ShowDialog()
                 If ExtDataDef.RB_Src_PSD1.Checked Then
                     If ExtDataDef.RB_Typ_EGY.Checked Then
-                        data_typ = EGY1
+                        data_typ = EGY_1
                     End If
                     If ExtDataDef.RB_Typ_POS.Checked Then
-                        data_typ = POS1
+                        data_typ = POS_1
                     End If
                 ElseIf ExtDataDef.RB_Src_PSD2.Checked Then
                     If ExtDataDef.RB_Typ_EGY.Checked Then
-                        data_typ = EGY2
+                        data_typ = EGY_2
                     End If
                     If ExtDataDef.RB_Typ_POS.Checked Then
-                        data_typ = POS2
+                        data_typ = POS_2
                     End If
                 End If
 
@@ -1213,7 +1213,7 @@ Public Class File_Select
                     MdiMain.TSMI_Tools.Enabled = False
                 End If
 
-                If fsel_mode = LD_ADD_DAT Then
+                If fsel_mode = OPEN_REF Then
                     ReDim ref_data(channel_ctr)
                     dat_name = FileName
                     ref_data = dat_data
@@ -1303,7 +1303,7 @@ Public Class File_Select
 
     Private Sub FileListBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Select Case fsel_mode
-            Case LD_DAT, LD_MMP, LD_CAL, LD_ADD_DAT
+            Case OPEN_DAQ, OPEN_MMP, OPEN_CLC, OPEN_REF
                 If Me.RB_Text.Checked = True Then
                     Call Preview_Inf()
                 End If
@@ -1331,7 +1331,7 @@ Public Class File_Select
 
         save_dat_typ = Basic_Routines.save_typ
         Select Case fsel_mode
-            Case SAV_DAQ
+            Case SAVE_DAQ
                 txt_Comment.Visible = True
                 lbl_Files.Visible = False
                 GBox_Prev.Visible = False
@@ -1372,7 +1372,7 @@ Public Class File_Select
                 ' against it.
                 SelectedFile = DAQ_SAVE
 
-            Case SAV_CAL
+            Case SAVE_CLC
                 txt_Comment.Visible = True
                 lbl_Files.Visible = False
                 GBox_Prev.Visible = False
@@ -1399,7 +1399,7 @@ Public Class File_Select
                 txt_Comment.Text = "User Comments" & vbCrLf
                 SelectedFile = CALC_SAVE
 
-            Case SAV_MMP
+            Case SAVE_MMP
                 lbl_Files.Visible = False
                 GBox_Prev.Visible = False
                 FileListBox.Visible = False
@@ -1426,7 +1426,7 @@ Public Class File_Select
                 txt_Comment.Text = "User Comments" & vbCrLf
                 SelectedFile = MMP_SAVE
 
-            Case LD_DAT
+            Case OPEN_DAQ
                 SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, DAQ_OPEN)
                 CaptionTitle = " Open DAQ File"
                 FilePattern = "Phoenix|*.e??;*.p??|" & _
@@ -1445,7 +1445,7 @@ Public Class File_Select
                     Me.Close()
                 End If
 
-            Case LD_CAL
+            Case OPEN_CLC
                 SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, CALC_OPEN)
                 CaptionTitle = " Open Calculation File"
                 FilePattern = "Calculation|*.acd;*.bcd|" & _
@@ -1461,7 +1461,7 @@ Public Class File_Select
                     Me.Close()
                 End If
 
-            Case LD_ADD_DAT
+            Case OPEN_REF
                 ' This read uses the literal "ADD_Open". The Ok handler writes through ADD_OPEN,
                 ' so both must name the same key.
                 SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, "ADD_Open")
@@ -1483,7 +1483,7 @@ Public Class File_Select
                     Me.Close()
                 End If
 
-            Case LD_MMP
+            Case OPEN_MMP
                 SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, MMP_OPEN)
                 FilePattern = "Protocol-File|*.mmp|" & _
                                "MTC-File|*.mtc|" & _
@@ -1509,10 +1509,10 @@ Public Class File_Select
         End Select
 
         Select Case fsel_mode
-            Case LD_DAT, _
-                 LD_CAL, _
-                 LD_ADD_DAT, _
-                 LD_MMP
+            Case OPEN_DAQ, _
+                 OPEN_CLC, _
+                 OPEN_REF, _
+                 OPEN_MMP
                 If SelectedFile = String.Empty Then
                     Me.Dispose()
                 End If
@@ -1521,7 +1521,7 @@ Public Class File_Select
 
     Private Sub FileListBox_SelectedIndexChanged1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileListBox.SelectedIndexChanged
         Select Case fsel_mode
-            Case LD_DAT, LD_MMP, LD_CAL, LD_ADD_DAT
+            Case OPEN_DAQ, OPEN_MMP, OPEN_CLC, OPEN_REF
                 If Me.RB_Text.Checked = True Then
                     Call Preview_Inf()
                 End If
@@ -1546,9 +1546,9 @@ Public Class File_Select
     Private Sub Button_Explore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Explorer.Click
         If SelectedFile <> "" Then
             Select Case fsel_mode
-                Case SAV_DAQ, SAV_CAL, SAV_MMP
+                Case SAVE_DAQ, SAVE_CLC, SAVE_MMP
                     Call ExplorerSave()
-                Case LD_DAT, LD_CAL, LD_ADD_DAT
+                Case OPEN_DAQ, OPEN_CLC, OPEN_REF
                     Call ExplorerOpen()
                     If Me.RB_Text.Checked = True Then
                         Call Preview_Inf()
@@ -1568,31 +1568,31 @@ Public Class File_Select
 
         If SelectedFile <> String.Empty Then
             Select Case fsel_mode
-                Case LD_DAT
+                Case OPEN_DAQ
                     ' Load modes read the list selection, which may differ from the file picked in
                     ' the Explorer dialog. The folder saved to Phoenix.ini is SelectedPath.
                     file_name = FileListBox.SelectedItem.ToString
                     LoadFileData(file_name)
                     Call WritePrivateProfileString(INI_SECT1, DAQ_OPEN, SelectedPath, ini_path & "Phoenix.ini")
 
-                Case LD_CAL
+                Case OPEN_CLC
                     file_name = FileListBox.SelectedItem.ToString
                     LoadCalcData(file_name)
                     Call WritePrivateProfileString(INI_SECT1, CALC_OPEN, SelectedPath, ini_path & "Phoenix.ini")
 
-                Case LD_ADD_DAT
+                Case OPEN_REF
                     file_name = FileListBox.SelectedItem.ToString
                     LoadFileData(file_name)
                     Call WritePrivateProfileString(INI_SECT1, ADD_OPEN, SelectedPath, ini_path & "Phoenix.ini")
 
-                Case LD_MMP
+                Case OPEN_MMP
                     file_name = FileListBox.SelectedItem.ToString
                     LoadProtocol(file_name)
                     Call WritePrivateProfileString(INI_SECT1, MMP_OPEN, SelectedPath, ini_path & "Phoenix.ini")
                     ' This label receives the full path picked in the Explorer dialog.
                     DAQ_Settings.lbl_MultiFile.Text = SelectedFile
 
-                Case SAV_DAQ
+                Case SAVE_DAQ
                     Call ExplorerSave()
                     ' A cancelled ExplorerSave leaves the marker in SelectedFile, so nothing is
                     ' saved or sent and the form closes below.
@@ -1608,14 +1608,14 @@ Public Class File_Select
                         Call USB_Ctrl_Trans("4004A35C01FE01", tmp_string)
                     End If
 
-                Case SAV_CAL
+                Case SAVE_CLC
                     Call ExplorerSave()
                     If SelectedFile <> CALC_SAVE Then
                         Call SaveCalcData()
                         Call WritePrivateProfileString(INI_SECT1, CALC_SAVE, SelectedPath, ini_path & "Phoenix.ini")
                     End If
 
-                Case SAV_MMP
+                Case SAVE_MMP
                     Call ExplorerSave()
                     If SelectedFile <> MMP_SAVE Then
                         Call SaveMultiDaq()

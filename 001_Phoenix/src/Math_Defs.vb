@@ -43,4 +43,17 @@ Module Math_Defs
     Public Const CALC_LNF As Byte = 21
     Public Const CALC_PKF As Byte = 22
 
+    ''' <summary>
+    ''' Savitzky-Golay smoothing (deriv 0) or derivative of window views into window 0. Bare until
+    ''' its own issue fills it: ok stays False.
+    ''' </summary>
+    Public Sub SVG_Smooth(ByVal views As Byte, ByVal Minch As Integer, ByVal Maxch As Integer, ByVal left As Byte, ByVal right As Byte, ByVal order As Byte, ByVal deriv As Byte, ByRef ok As Boolean)
+    End Sub
+
+    ''' <summary>
+    ''' Derivative of the active window. Its menu item is disabled; it exists for the build.
+    ''' </summary>
+    Public Sub Diff_Calc()
+    End Sub
+
 End Module

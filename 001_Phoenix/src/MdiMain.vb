@@ -52,7 +52,6 @@ Partial Public Class MdiMain
     Dim myUsbDev As UsbDevice
     ' Number of devices in the system
     Dim NoDevices As UInt32
-    Const LICENSE_STRING As String = "YOUR_WINDRIVER_LICENSE_KEY"
     ' Manufacture ID
     Const VENDOR_ID As UInt16 = 1204
     ' Demonstration board ID
