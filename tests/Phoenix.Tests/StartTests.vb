@@ -16,6 +16,7 @@ Public Class StartTests
                    Assert.Equal("Acquired Data: Energy", child_property(1).title)
                    Assert.True(graphs(1).Visible)
                    Assert.True(graphs(2).Visible)
+                   Assert.Empty(Ui.Boxes)
                    PhoenixApp.Close(main)
                End Sub)
     End Sub
