@@ -519,7 +519,8 @@ Partial Public Class MdiMain
     Private Sub TSM_Set_FitPara_Click(ByVal sender As System.Object, _
                 ByVal e As System.EventArgs) Handles TSM_Set_FitPara.Click
         ' The dialog opens even with no windows; only the redraw needs WIN_FLG.
-        FitParameter.ShowDialog(Me)
+        ' OK has written the [FIT] constants: the menu texts and the line colour follow them.
+        If FitParameter.ShowDialog(Me) = DialogResult.OK Then Get_INI_StartUp(ini_path & INI_NAME)
         If WIN_FLG Then
             ReDrawAll()
         End If
