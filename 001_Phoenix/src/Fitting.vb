@@ -80,6 +80,9 @@ Module Fitting
                 Dim model = ObjectiveFunction.NonlinearModel(peak, _
                     Vector(Of Double).Build.DenseOfArray(x), Vector(Of Double).Build.DenseOfArray(y))
                 Dim p = New LevenbergMarquardtMinimizer().FindMinimum(model, guess).MinimizingPoint
+                If Double.IsNaN(p(0)) Or Double.IsNaN(p(1)) Or Double.IsNaN(p(2)) Then
+                    Throw New ArithmeticException("no convergence")
+                End If
                 Dim area As Double = 0
                 For i = 0 To n - 1
                     fitcurve(i) = peak(p, x(i))
@@ -89,9 +92,6 @@ Module Fitting
                        ", FWHM = " & Format(Fwhm(t, shape, p(0), Math.Abs(p(1)), p(2)), "#,##0.00") & _
                        ", Height = " & Format(p(2), "#,##0.0") & _
                        ", Area = " & Format(area, "#,##0")
-                If Double.IsNaN(p(0)) Or Double.IsNaN(p(1)) Or Double.IsNaN(p(2)) Then
-                    Throw New ArithmeticException("no convergence")
-                End If
             End If
             graphs(fit_windx).lbl_info3.Text = info & " (Ch. " & lo & " to " & hi & ")"
             DrawFitCurve(lo)
