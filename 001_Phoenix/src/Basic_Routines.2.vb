@@ -183,7 +183,7 @@ Partial Module Basic_Routines
     ' Output VALUES (all UNITs of returned value are in Angstroms)
     '  x_value       calculated scatt. vector length of marker position
     '******************************************************************************************
-    Private Sub ScatteringVector_Length(ByVal det_range As Int32, ByVal psd_pb_offset As Int32, _
+    Public Sub ScatteringVector_Length(ByVal det_range As Int32, ByVal psd_pb_offset As Int32, _
                              ByVal SampDet_dist As Int32, ByVal pos_marker As Int32, _
                              ByVal x_fact1 As Double, ByVal x_fact2 As Double, ByRef x_value As Double)
 

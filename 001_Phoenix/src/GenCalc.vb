@@ -1,6 +1,6 @@
 ''' <summary>
-''' Bare dialog: only its menu item opens it. Its own issue gives it its controls and its work.
+''' Simple Math. Its menu item is disabled and nothing enables it; the form exists for the build.
 ''' </summary>
 Public Class GenCalc
-    Inherits System.Windows.Forms.Form
+
 End Class

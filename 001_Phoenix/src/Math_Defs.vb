@@ -44,16 +44,27 @@ Module Math_Defs
     Public Const CALC_PKF As Byte = 22
 
     ''' <summary>
-    ''' Savitzky-Golay smoothing (deriv 0) or derivative of window views into window 0. Bare until
-    ''' its own issue fills it: ok stays False.
+    ''' Savitzky-Golay smoothing (deriv 0) or derivative of window views into the data of window 0:
+    ''' left and right points around each channel of Minch..Maxch, polynomial of the given order.
+    ''' ok is False when the channels are fewer than the points.
     ''' </summary>
     Public Sub SVG_Smooth(ByVal views As Byte, ByVal Minch As Integer, ByVal Maxch As Integer, ByVal left As Byte, ByVal right As Byte, ByVal order As Byte, ByVal deriv As Byte, ByRef ok As Boolean)
+        ok = Maxch - Minch >= CInt(left) + right
+        If Not ok Then
+            MsgBox("More data points (left + right) than channels!", MsgBoxStyle.Exclamation, " Invalid Parameter")
+            Exit Sub
+        End If
+        Calc_Store(SG_Filter(Calc_Source(views), Minch, Maxch, left, right, order, deriv), Minch, Maxch)
     End Sub
 
     ''' <summary>
     ''' Derivative of the active window. Its menu item is disabled; it exists for the build.
     ''' </summary>
     Public Sub Diff_Calc()
+        Dim views As Byte = MdiMain.ActiveMdiChild.Tag
+        Dim ok As Boolean
+        SVG_Smooth(views, child_property(views).min_chan, child_property(views).max_chan, 1, 1, 1, 1, ok)
+        If ok Then Calc_Show(views, CALC_DIF)
     End Sub
 
 End Module
