@@ -42,8 +42,9 @@ Partial Module Math_Defs
             Dim start As Integer = Math.Max(Minch, Math.Min(i - left, Maxch - npts + 1))
             Dim offs As Integer = i - start
             If coef(offs) Is Nothing Then
-                Dim a = Matrix(Of Double).Build.Dense(npts, order + 1, Function(r, c) (r - offs) ^ c)
-                coef(offs) = a.PseudoInverse().Row(deriv).Multiply(fact).ToArray()
+                ' In units of npts channels, so that high orders stay well conditioned.
+                Dim a = Matrix(Of Double).Build.Dense(npts, order + 1, Function(r, c) ((r - offs) / npts) ^ c)
+                coef(offs) = a.PseudoInverse().Row(deriv).Multiply(fact / npts ^ deriv).ToArray()
             End If
             Dim sum As Double = 0
             For j As Integer = 0 To npts - 1
