@@ -58,7 +58,8 @@ Module Math_Defs
     End Sub
 
     ''' <summary>
-    ''' Derivative of the active window. Its menu item is disabled; it exists for the build.
+    ''' Derivative of the active window into window 0 (CALC_DIF): the central difference, a line
+    ''' through one point on each side. Its menu item is disabled; it exists for the build.
     ''' </summary>
     Public Sub Diff_Calc()
         Dim views As Byte = MdiMain.ActiveMdiChild.Tag
