@@ -12,9 +12,16 @@ Public Class Child
         Dim idx As Byte = CByte(Tag)
 
         child_property(idx).data_typ = 0
-        If mrk_windx = idx Then mrk_windx = MAX_WIN_IDX
+        If mrk_windx = idx Then
+            mrk_windx = MAX_WIN_IDX
+            MdiMain.TSM_Disp_Markers.Checked = False
+            MdiMain.TSB_Marker.Checked = False
+        End If
         If fit_windx = idx Then fit_windx = MAX_WIN_IDX
-        If hom_windx = idx Then hom_windx = MAX_WIN_IDX
+        If hom_windx = idx Then
+            hom_windx = MAX_WIN_IDX
+            MdiMain.TSM_Disp_Flatness.Checked = False
+        End If
         MdiMain.TSM_ShowEnergy.Enabled = True
         MdiMain.TSM_ShowPosition.Enabled = True
     End Sub

@@ -615,6 +615,7 @@ ByVal e As System.EventArgs) Handles Me.RightToLeftLayoutChanged
             ' mrk_windx.
             mrk_windx = 17
         End If
+        Call ShowStatus()
 
         ' With stored data the plot is rebuilt by RefreshDynamic, but only when no run is in
         ' progress or in repeat mode. Other windows are only replotted.
