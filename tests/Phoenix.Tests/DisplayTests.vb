@@ -287,7 +287,7 @@ Public Class DisplayTests
                        Assert.Equal(154060UI, lambda)
                        Assert.StartsWith(" &1: 1.290keV /", graphs(1).lbl_mark1.Text)
                    Finally
-                       mark_mode = Marker_Text.channel
+                       mark_mode = Marker_Text.channel : x_fact(0) = 0 : PSD_AlignMode = 0 : det1_offset = 0 : lambda = 0
                        PhoenixApp.Close(main)
                    End Try
                End Sub)
