@@ -192,7 +192,7 @@ Partial Public Class Main_Cfg
             If HVM_FLG Then Check_HV_ON()
 
             TSS_lbl_info.Text = "Processing Firmware-Update..."
-            Firmware.Show()
+            DLGFirmware.Show()
             Delay(100)
 
             ' Integer assignment rounds the Double sum, and the second term is 1 whenever byt_cnt
@@ -231,7 +231,7 @@ Partial Public Class Main_Cfg
                         Next dt_cnt
                         USB_Ctrl_Trans(cmd, retval)
                         pg_idx += 64
-                        Firmware.ProgressBar1.Value = lg_cnt / 1023 * 100
+                        DLGFirmware.ProgressBar1.Value = lg_cnt / 1023 * 100
                     Next lg_cnt
                 End If
 
@@ -246,7 +246,7 @@ Partial Public Class Main_Cfg
                 cmd = "4004B04F01FE" & Hex(retval.Length / 2).PadLeft(2, "0"c)
                 txt_line = USB_Ctrl_Trans(cmd, retval)
                 Delay(500)
-                Firmware.Close()
+                DLGFirmware.Close()
                 If txt_line = USBMsg_Ok Then
                     TSS_lbl_info.Text = "Firmware-Update successfully finished"
                     Delay(200)
@@ -258,13 +258,13 @@ Partial Public Class Main_Cfg
                     TSS_lbl_info.Text = "Could not finish Firmware-Update!"
                 End If
             Else
-                Firmware.Close()
+                DLGFirmware.Close()
                 TSS_lbl_info.Text = "Could not finish Firmware-Update!"
             End If
 
 
         Catch ex As Exception
-            Firmware.Close()
+            DLGFirmware.Close()
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, " FW-Update Error")
 
         End Try
@@ -582,7 +582,7 @@ Partial Public Class Main_Cfg
                         ' A full 16-byte password reply (32 hex characters) opens Login. Anything
                         ' shorter falls back to NewLogin with an empty HW_Pwd.
                         If retstr.Length = Msg_Len Then
-                            HW_Pwd = Hex_to_Char(retstr)
+                            HW_Pwd = Conv_hex2char(retstr)
                             Login.ShowDialog()
                         Else
                             HW_Pwd = ""

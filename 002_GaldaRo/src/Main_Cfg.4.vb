@@ -17,11 +17,11 @@ Partial Public Class Main_Cfg
 
         '-- Deadtime -------------------
 
-        sval = Get_Cfg_Data(cfg_file, 1, "DEADTIME", "LIFE_CORRECTION", 255, 1) : HSC_deadtime.Value = sval
+        sval = Get_Cfg_Data(cfg_file, 1, "DEADTIME", "LIFE_CORRECTION", 255, 1) : If sval > 0 Then HSC_deadtime.Value = sval
         ' The file stores dead time in tenths of a microsecond, so 25 shows as "2.5 µs".
         lbl_deadtime.Text = Format(sval / 10, "0.0") & " µs"
 
-        sval = Get_Cfg_Data(cfg_file, 1, "DEADTIME", "Live-Time Calculation", 10000, 0) : HSc_RateAvg.Value = sval
+        sval = Get_Cfg_Data(cfg_file, 1, "DEADTIME", "Live-Time Calculation", 10000, 0) : If sval > 0 Then HSc_RateAvg.Value = sval
         ' The file stores the averaging time in 10 ms steps, so 50 shows as "500 ms". The "###"
         ' format prints no digits for 0, which leaves only " ms".
         lbl_RateAvg.Text = Format(sval * 10, "###") & " ms"
@@ -74,7 +74,7 @@ Partial Public Class Main_Cfg
         sval = Get_Cfg_Data(cfg_file, 1, "HVC_PAR", "HVC_PARA", 65535, 0)
         ' The scroll bar holds counts / 100. Assigning the Double result rounds it, so 1250 sets
         ' 12, and the first scroll then relabels it as 1,200.
-        HSC_StartCounts.Value = sval / 100
+        If sval > 0 Then HSC_StartCounts.Value = sval / 100
         ' The label shows the exact count from the file. "#,###" prints nothing for 0.
         lbl_StartCounts.Text = Format(sval, "#,###") & " cts"
 
@@ -332,6 +332,14 @@ Partial Public Class Main_Cfg
         ' The flag becomes True only once the form is first displayed, not while it is being
         ' loaded.
         AppRunning_FLG = True
+        ' A board plugged in at start attaches while the window loads, before the flag is set:
+        ' its form items and status are shown now.
+        If DEV_FLG Then
+            Set_Form_Items()
+            Show_Status()
+        Else
+            TSS_lbl_info.Text = "Running without hardware"
+        End If
     End Sub
 
     Private Sub HSC_StartCounts_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HSC_StartCounts.Scroll

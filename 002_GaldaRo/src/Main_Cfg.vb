@@ -5,7 +5,7 @@ Partial Public Class Main_Cfg
     Inherits System.Windows.Forms.Form
 
     Private AppRunning_FLG As Boolean
-    Private Const LICENSE_STRING As String = "<WINDRIVER_LICENSE_STRING>"
+    Private SMEM_OK As Boolean
     Private Const VENDOR_ID As Short = &H4B4
     Private Const PRODUCT_ID As Short = &H1002
     Private Const DEFAULT_DRIVER_NAME As String = "windrvr6"

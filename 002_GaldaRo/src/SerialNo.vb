@@ -21,16 +21,16 @@ Public Class SerialNo
             txt_SN_article.Text = Mid(tmp, 21, 4)
             myInt = CInt(Mid(tmp, 21, 4)) - 100
             If myInt >= 10 Then myInt -= 10
-            If myInt <= cmb_dev_type.MaxDropDownItems Then cmb_dev_type.SelectedIndex = myInt  ' Product-line
+            If myInt < cmb_dev_type.Items.Count Then cmb_dev_type.SelectedIndex = myInt  ' Product-line
             txt_SN_type.Text = Mid(tmp, 25, 4)
             myInt = Mid(tmp, 25, 1)
-            If myInt <= cmb_gas_cfg.MaxDropDownItems Then cmb_gas_cfg.SelectedIndex = myInt
+            If myInt < cmb_gas_cfg.Items.Count Then cmb_gas_cfg.SelectedIndex = myInt
             myInt = Mid(tmp, 26, 1)
-            If myInt <= cmb_MEM_cfg.MaxDropDownItems Then cmb_MEM_cfg.SelectedIndex = myInt
+            If myInt < cmb_MEM_cfg.Items.Count Then cmb_MEM_cfg.SelectedIndex = myInt
             myInt = Mid(tmp, 27, 1)
-            If myInt < cmb_flow_cfg.MaxDropDownItems Then cmb_flow_cfg.SelectedIndex = myInt
+            If myInt < cmb_flow_cfg.Items.Count Then cmb_flow_cfg.SelectedIndex = myInt
             myInt = Mid(tmp, 28, 1)
-            If myInt <= cmb_HV_cfg.MaxDropDownItems Then cmb_HV_cfg.SelectedIndex = myInt
+            If myInt < cmb_HV_cfg.Items.Count Then cmb_HV_cfg.SelectedIndex = myInt
             txt_SN_inc.Text = Mid(tmp, 29, 4)
             myInt = CInt(Mid(tmp, 29, 4)) Xor 8465
             ' If the value exceeds Maximum, the scrollbar keeps its old value, and the label below
@@ -72,18 +72,18 @@ Public Class SerialNo
             txt_SN_article.Text = Mid(Cfg_SerNo, 21, 4)
             myInt = CInt(Mid(Cfg_SerNo, 21, 4)) - 100
             If myInt >= 10 Then myInt -= 10
-            If myInt <= cmb_dev_type.MaxDropDownItems Then cmb_dev_type.SelectedIndex = myInt  ' Product-line
+            If myInt < cmb_dev_type.Items.Count Then cmb_dev_type.SelectedIndex = myInt  ' Product-line
             txt_SN_type.Text = Mid(Cfg_SerNo, 25, 4)
             myInt = Mid(Cfg_SerNo, 25, 1)
-            If myInt <= cmb_gas_cfg.MaxDropDownItems Then cmb_gas_cfg.SelectedIndex = myInt
+            If myInt < cmb_gas_cfg.Items.Count Then cmb_gas_cfg.SelectedIndex = myInt
             myInt = Mid(Cfg_SerNo, 26, 1)
-            If myInt <= cmb_MEM_cfg.MaxDropDownItems Then cmb_MEM_cfg.SelectedIndex = myInt
+            If myInt < cmb_MEM_cfg.Items.Count Then cmb_MEM_cfg.SelectedIndex = myInt
             ' Here the flow digit is parsed as hexadecimal, while Receive_SerNo reads it as
             ' decimal.
             myInt = Convert.ToByte((Mid(Cfg_SerNo, 27, 1)), 16)
-            If myInt <= cmb_flow_cfg.MaxDropDownItems Then cmb_flow_cfg.SelectedIndex = myInt
+            If myInt < cmb_flow_cfg.Items.Count Then cmb_flow_cfg.SelectedIndex = myInt
             myInt = Mid(Cfg_SerNo, 28, 1)
-            If myInt <= cmb_HV_cfg.MaxDropDownItems Then cmb_HV_cfg.SelectedIndex = myInt
+            If myInt < cmb_HV_cfg.Items.Count Then cmb_HV_cfg.SelectedIndex = myInt
             txt_SN_inc.Text = Mid(Cfg_SerNo, 29, 4)
             myInt = CInt(Mid(Cfg_SerNo, 29, 4)) Xor 8465
             If myInt <= HSc_Inc_no.Maximum Then HSc_Inc_no.Value = myInt

@@ -1,0 +1,6 @@
+''' <summary>
+''' Filled by the issue "GaldaRo: firmware download, print and the Tests menu".
+''' </summary>
+Public Class Memory
+    Inherits System.Windows.Forms.Form
+End Class
