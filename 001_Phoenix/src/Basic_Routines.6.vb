@@ -164,7 +164,7 @@ Partial Module Basic_Routines
             hvstr = USB_Ctrl_Trans(hwstr, String.Empty)
             ' If the read fails, hv1 keeps its earlier value. The PSD2 line can then repeat the
             ' PSD1 voltage, or show "0".
-            If hvstr <> USBMsg_NoHW And hvstr.Length = 2 Then
+            If hvstr <> USBMsg_NoHW And hvstr.Length = 4 Then
                 ' The voltage falls as the register value rises: max_pwm times (65535 minus the
                 ' register).
                 hv1 = Format(max_pwm * (65535 - CLng("&H" & hvstr)), "0")
@@ -173,7 +173,7 @@ Partial Module Basic_Routines
             If MUX_FLG Then
                 hwstr = "C003728D02FD02"
                 hvstr = USB_Ctrl_Trans(hwstr, String.Empty)
-                If hvstr <> USBMsg_NoHW And hvstr.Length = 2 Then
+                If hvstr <> USBMsg_NoHW And hvstr.Length = 4 Then
                     hv1 = Format(max_pwm * (65535 - CLng("&H" & hvstr)), "0")
                 End If
                 Multi_Info = Multi_Info & "High-VoltagePSD2: " & hv1 & "V" & ControlChars.NewLine
@@ -185,7 +185,7 @@ Partial Module Basic_Routines
         hvstr = String.Empty
         hwstr = "C00334CB01FE04"
         hvstr = USB_Ctrl_Trans(hwstr, String.Empty)
-        If hvstr <> USBMsg_NoHW And hvstr.Length = 4 Then
+        If hvstr <> USBMsg_NoHW And hvstr.Length = 8 Then
             tr_fac = CLng("&H" & Right(hvstr, 4))
         End If
 

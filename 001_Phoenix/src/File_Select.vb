@@ -738,7 +738,7 @@ Public Class File_Select
                                 ' catch.
                                 StopMode = Mid(rd_data, rd_data.Length, 1)
                             Else
-                                StopMode = Mid(rd_data, pos, 1)
+                                StopMode = Mid(rd_data, pos + 1, 1)
                             End If
                         End If
                     Else

@@ -432,7 +432,7 @@ Partial Public Class MdiMain
 
         ' The device is switched off before the USB manager is disposed at the end, since every
         ' call needs it.
-        USB_Ctrl_Trans("4004609F01FE01", "")     'Deactivate HV
+        USB_Ctrl_Trans("4004609F01FE01", "00")   'Deactivate HV
         USB_Ctrl_Trans("4001807F01FE00", "")     'Disable DAQ
 
         RemoveHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
