@@ -535,6 +535,7 @@ Partial Public Class MdiMain
             ByVal e As System.EventArgs) Handles TSM_Set_HighVoltCtrl.Click
         Dim Ret_Val As String                   'Returned value from function
         Dim Str_Send As String                  'Send string to USB
+        Dim was_on As Boolean = TSM_Set_HighVoltCtrl.Checked
 
         ' ----- temporarily set timer to off -----
         Timer_Refresh.Enabled = False
@@ -545,7 +546,7 @@ Partial Public Class MdiMain
         If Ret_Val.Length = 4 Then
             ' If the product is fractional, CInt rounds it, so a value below 0.5 counts as off.
             If CInt((65535 - Convert.ToInt32(Ret_Val, 16)) * max_pwm) > 0 Then
-                If Not TSM_Set_HighVoltCtrl.Checked Then
+                If Not was_on Then
                     ' ----- activate high-voltage control -----
                     TSM_Set_HighVoltCtrl.Checked = True  'TRUE means currently active
                     Str_Send = "400230CF01FE00"
@@ -576,9 +577,8 @@ Partial Public Class MdiMain
             Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
             If Ret_Val.Length = 4 Then
                 If CInt((65535 - Convert.ToInt32(Ret_Val, 16)) * max_pwm) > 0 Then
-                    ' Checked is read again here, after the detector 1 block may already have
-                    ' changed it.
-                    If Not TSM_Set_HighVoltCtrl.Checked Then
+                    ' Both blocks switch to the same state, the opposite of the one at the click.
+                    If Not was_on Then
                         ' ----- activate high-voltage control -----
                         TSM_Set_HighVoltCtrl.Checked = True  'TRUE means currently active
                         Str_Send = "400230CF01FE00"

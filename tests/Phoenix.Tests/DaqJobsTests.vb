@@ -1,0 +1,213 @@
+Imports System.Reflection
+Imports Phoenix
+
+''' <summary>
+''' Phoenix's acquisition, settings, high-voltage, discriminator, firmware and hardware jobs,
+''' run through MdiMain's own menu items and toolbar buttons, with the simulated board or in
+''' DEMO mode.
+''' </summary>
+<Collection("UI")>
+Public Class DaqJobsTests
+
+    ''' <summary>Runs act on the first open form of type T as soon as it shows (a modal dialog).</summary>
+    Private Shared Sub OnDialog(Of T As Form)(ByVal act As Action(Of T))
+        Dim tm As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                If f Is Nothing Then Return
+                                tm.Stop()
+                                act(f)
+                            End Sub
+        tm.Start()
+    End Sub
+
+    ''' <summary>Leaves the board idle (its restart command) for the next test, and closes.</summary>
+    Private Shared Sub CloseIdle(ByVal main As MdiMain)
+        USB_Ctrl_Trans("400110EF03FC00")
+        PhoenixApp.Close(main)
+    End Sub
+
+    Private Shared Function Egy1Sum() As Long
+        Return raw_data(1).Skip(1).Sum(Function(v) CLng(v))
+    End Function
+
+    <Fact>
+    Public Sub Acquisition_starts_pauses_continues_and_ends_at_its_preset()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       StopMode = 1 : StopTime = 2 : TrigMode = 0 : daq_saved = True
+                       main.TSB_DAQStart.PerformClick()
+                       Assert.True(Ui.Pump(1500, Function() daq_status = 1 AndAlso Egy1Sum() > 0), main.TSS_lbl_info.Text)
+                       main.TSB_DAQPause.PerformClick()
+                       Assert.True(Ui.Pump(1000, Function() daq_status = 2), CStr(daq_status))
+                       Ui.Pump(300)
+                       Dim paused = child_property(1).sum_cts
+                       main.TSM_Acqu_Cont.PerformClick()
+                       Assert.True(Ui.Pump(4000, Function() main.TSS_lbl_info.Text.Contains("Measurement finished by: Real-Time")), main.TSS_lbl_info.Text)
+                       Assert.True(child_property(1).sum_cts > paused)
+                       Assert.Equal(4, CInt(daq_status))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Demo_mode_acquisition_grows_the_dummy_spectra()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=False)
+                   daq_saved = True
+                   main.TSB_DAQStart.PerformClick()
+                   Assert.Equal(1, CInt(daq_status))
+                   Dim first = Egy1Sum()
+                   Assert.True(Ui.Pump(2000, Function() Egy1Sum() > first))
+                   PhoenixApp.Close(main)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Measurement_settings_ok_sends_the_preset_and_cancel_keeps_it()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       Ui.Answer = DialogResult.Yes
+                       OnDialog(Of DAQ_Settings)(Sub(d)
+                                                     d.cmb_stop_cond.SelectedIndex = 0
+                                                     d.txt_preset.Text = "7"
+                                                     d.Button_Ok.PerformClick()
+                                                 End Sub)
+                       main.TSB_Set_Measurement.PerformClick()
+                       StopTime = 0
+                       Get_DAQ_Settings()
+                       Assert.Equal(7UI, StopTime)
+                       OnDialog(Of DAQ_Settings)(Sub(d)
+                                                     d.txt_preset.Text = "9"
+                                                     d.Button_Cancel.PerformClick()
+                                                 End Sub)
+                       main.TSB_Set_Measurement.PerformClick()
+                       Get_DAQ_Settings()
+                       Assert.Equal(7UI, StopTime)
+                       Ui.Answer = DialogResult.OK
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub High_voltage_is_set_per_detector_and_control_follows_it()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       Dim shown As String = Nothing
+                       OnDialog(Of HV_Adjust)(Sub(d)
+                                                  d.NUD_HV1.Value = 1500
+                                                  d.NUD_HV2.Value = 1200
+                                                  d.Button_Set.PerformClick()
+                                                  shown = d.lbl_Act1.Text
+                                                  d.Button_Close.PerformClick()
+                                              End Sub)
+                       main.TSM_Set_HV.PerformClick()
+                       Assert.Equal("Actual: 1500 V", shown)
+                       Dim hv2 = (65535 - Convert.ToInt32(USB_Ctrl_Trans(GET_HV_ACT2, ""), 16)) * max_pwm
+                       Assert.InRange(hv2, 1199.0, 1201.0)
+                       main.TSM_Set_HighVoltCtrl.PerformClick()
+                       Assert.True(HVC_FLG)
+                       Assert.Equal("HVC of Det.1 active", main.lbl_HVC_Det1.Text)
+                   Finally
+                       USB_Ctrl_Trans("400230CF02FD00") : USB_Ctrl_Trans(SET_HVM_OFF1) : USB_Ctrl_Trans(SET_HVM_OFF2)
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Discriminator_bars_move_by_keys_and_set_sends_them_to_the_board()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       daq_saved = True
+                       main.TSM_Set_Discr.PerformClick()
+                       Assert.Equal(CInt(SET_LIM), mouse_action)
+                       Dim lo = child_property(1).lo_limit, up = child_property(1).up_limit
+                       Dim key = GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+                       key.Invoke(graphs(1), {New KeyEventArgs(Keys.Right Or Keys.Control)})   ' lower bar, large step
+                       key.Invoke(graphs(1), {New KeyEventArgs(Keys.Up)})
+                       key.Invoke(graphs(1), {New KeyEventArgs(Keys.Left)})                   ' upper bar, one channel
+                       Assert.Equal(lo + 10, EgyDiscrLims(1))
+                       Assert.Equal(up - 1, EgyDiscrLims(2))
+                       main.TSB_SetDisc.PerformClick()
+                       Assert.Equal(0, mouse_action)
+                       Dim fac = 16384 \ EgyBins
+                       Assert.Equal((lo + 10) * fac, Convert.ToInt32(USB_Ctrl_Trans("C00341BE01FE02", ""), 16))
+                       Assert.Equal((up - 1) * fac, Convert.ToInt32(USB_Ctrl_Trans("C00341BE02FD02", ""), 16))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Discriminator_mouse_moves_the_nearer_bar_and_esc_restores_the_limits()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       main.TSM_Set_Discr.PerformClick()
+                       Dim lo = child_property(1).lo_limit, up = child_property(1).up_limit
+                       Dim pb = graphs(1).PB_Plot
+                       Dim chan = up + 5
+                       Dim x = CInt((chan - child_property(1).min_chan) * pb.Width / (child_property(1).max_chan - child_property(1).min_chan))
+                       GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).
+                           Invoke(pb, {New MouseEventArgs(MouseButtons.Left, 1, x, 10, 0)})
+                       Assert.Equal(lo, EgyDiscrLims(1))
+                       Assert.InRange(EgyDiscrLims(2), chan - 2, chan + 2)
+                       main.TSB_EscDisc.PerformClick()
+                       Assert.Equal(0, mouse_action)
+                       Assert.Equal(up, EgyDiscrLims(2))
+                       Assert.Equal(up, child_property(1).up_limit)
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Rate_meter_choices_show_in_the_status_bar_and_reach_the_board()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       main.TSM_IntADCRate.PerformClick()
+                       Assert.Equal("ADC-Rate of Det.1:", main.lbl_RM_Int1.Text)
+                       Assert.False(main.TSM_IntDETRate.Checked)
+                       Ui.Answer = DialogResult.Yes
+                       main.TSM_ExtPOSRate.PerformClick()
+                       Ui.Answer = DialogResult.OK
+                       Assert.Equal("Ext. RM is displaying Position-Rate", main.TSS_lbl_Ext.Text)
+                       Assert.Equal("01", USB_Ctrl_Trans("C00342BD01FE01", ""))
+                       main.TSM_ExtTotalRate.PerformClick()
+                       Assert.Equal("00", USB_Ctrl_Trans("C00342BD01FE01", ""))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Hardware_reset_detaches_the_board_and_it_attaches_again()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       daq_saved = True
+                       main.TSM_Set_HWReset.PerformClick()
+                       Assert.True(Ui.Pump(3000, Function() main.TSS_lbl_USB.Text = " USB detached"), main.TSS_lbl_USB.Text)
+                       Assert.False(main.TSM_Set_HWReset.Enabled)
+                       Assert.True(Ui.Pump(5000, Function() DEV_FLG AndAlso main.TSS_lbl_USB.Text = " USB attached"), main.TSS_lbl_USB.Text)
+                       Assert.True(main.TSM_Set_HWReset.Enabled)
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+End Class
