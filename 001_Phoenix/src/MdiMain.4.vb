@@ -721,6 +721,8 @@ ByVal e As System.EventArgs) Handles Me.RightToLeftLayoutChanged
     Private Sub TSM_FileExit_Click(ByVal sender As Object, _
     ByVal e As System.EventArgs) Handles TSM_FileExit.Click, TSB_Exit.Click
 
+        ' With unsaved data, No keeps the program open so that they can be saved.
+        If Not Check4Save("Exit Phoenix") Then Exit Sub
         ' The refresh timer is stopped before closing, so no tick plots into forms that are
         ' closing.
         Timer_Refresh.Enabled = False

@@ -56,6 +56,7 @@ Public Class DaqJobsTests
     <Fact>
     Public Sub Demo_mode_acquisition_grows_the_dummy_spectra()
         Ui.Run(Sub()
+                   daq_status = 0
                    Dim main = PhoenixApp.Start(board:=False)
                    daq_saved = True
                    main.TSB_DAQStart.PerformClick()
@@ -207,6 +208,78 @@ Public Class DaqJobsTests
                    Finally
                        CloseIdle(main)
                    End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>An Intel-HEX file of n data bytes whose last two bytes make the firmware string fw.</summary>
+    Private Shared Function HexFile(ByVal n As Integer, ByVal fw As String) As String
+        Dim data = Enumerable.Range(0, n).Select(Function(i) CByte(i And &H7F)).ToArray()
+        data(n - 1) = Convert.ToByte(fw.Substring(0, 2), 16) : data(n - 2) = Convert.ToByte(fw.Substring(2, 2), 16)
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "i4_fw_" & fw & ".h86")
+        Using w As New StreamWriter(path)
+            For a = 0 To n - 1 Step 16
+                Dim k = Math.Min(16, n - a)
+                w.WriteLine(":" & k.ToString("X2") & a.ToString("X4") & "00" & String.Concat(data.Skip(a).Take(k).Select(Function(b) b.ToString("X2"))) & "00")
+            Next
+            w.WriteLine(":00000001FF")
+        End Using
+        Return path
+    End Function
+
+    Private Shared Sub FirmwareUpdate(ByVal main As MdiMain, ByVal file As String)
+        main.OpenFileDialog.FileName = file
+        GetType(MdiMain).GetMethod("Do_FW_Update", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub Firmware_update_downloads_the_file_and_the_board_comes_back_with_it()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       FirmwareUpdate(main, HexFile(200, "1111"))
+                       Assert.Equal("Firmware-Update successfully finished", main.TSS_lbl_info.Text)
+                       Assert.True(Ui.Pump(5000, Function() DEV_FLG AndAlso main.TSS_lbl_USB.Text = " USB attached"), main.TSS_lbl_USB.Text)
+                       Assert.Equal("1111", USB_Ctrl_Trans("C00331CE01FE02"))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Firmware_of_another_type_is_refused_before_anything_is_sent()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       Dim old = USB_Ctrl_Trans("C00331CE01FE02")
+                       FirmwareUpdate(main, HexFile(100, "2" & old.Substring(1)))
+                       Assert.Contains(Ui.Boxes, Function(b) b.Contains("Different Firmware types!"))
+                       Ui.Pump(500)
+                       Assert.True(DEV_FLG)
+                       Assert.Equal(old, USB_Ctrl_Trans("C00331CE01FE02"))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Exit_asks_about_unsaved_data_and_stays_on_no()
+        Ui.Run(Sub()
+                   daq_status = 0
+                   Dim main = PhoenixApp.Start(board:=False)
+                   daq_saved = False
+                   Ui.Answer = DialogResult.No
+                   main.TSB_Exit.PerformClick()
+                   Ui.Answer = DialogResult.OK
+                   Assert.Contains(Ui.Boxes, Function(b) b.Contains("Exit Phoenix without saving data?"))
+                   Assert.True(main.Visible)
+                   Ui.Answer = DialogResult.Yes
+                   main.TSB_Exit.PerformClick()
+                   Ui.Answer = DialogResult.OK
+                   Ui.Pump(200)
+                   If Not main.IsDisposed Then PhoenixApp.Close(main)
+                   Assert.True(main.IsDisposed)
                End Sub)
     End Sub
 
