@@ -283,4 +283,38 @@ Public Class DaqJobsTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Protocol_file_gives_its_stop_mode_and_one_row_per_frame()
+        Ui.Run(Sub()
+                   Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "i4_protocol.mmp")
+                   IO.File.WriteAllLines(file, {"Protocol", "StopMode,2", "idle,preset", "5,10", "3,20", "7,30"})
+                   StopMode = 1 : last_frame = 0
+                   Ui.Boxes.Clear()
+                   Using fs As New File_Select()
+                       GetType(File_Select).GetMethod("LoadProtocol", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fs, {file})
+                   End Using
+                   Assert.Empty(Ui.Boxes)
+                   Assert.Equal(2, CInt(StopMode))
+                   Assert.Equal(3, CInt(last_frame))
+                   Assert.Equal({5L, 10L, 3L, 20L, 7L, 30L}, {multi_par(0, 0), multi_par(0, 1), multi_par(1, 0), multi_par(1, 1), multi_par(2, 0), multi_par(2, 1)})
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Multi_measurement_info_shows_the_boards_voltage_and_control_mode()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       USB_Ctrl_Trans(SET_HV_PREV1, Hex(65535 - CInt(1500 / max_pwm)))
+                       first_frame = 1 : last_frame = 0
+                       Dim info = Multi_Info()
+                       Assert.Contains("High-VoltagePSD1: 1500V", info)
+                       Assert.Contains("MAX HV-Ctrl", info)
+                   Finally
+                       USB_Ctrl_Trans(SET_HVM_OFF1)
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
 End Class
