@@ -482,7 +482,8 @@ Public Class DAQ_Settings
             MdiMain.TSB_SetDisc.Enabled = False
         Else
             Me.multi_protocol = "not specified"
-            For i As Integer = 1 To 255
+            ' A loaded protocol leaves multi_par with one row per frame.
+            For i As Integer = 1 To UBound(multi_par)
                 multi_par(i, 0) = 0
                 multi_par(i, 1) = 0
             Next

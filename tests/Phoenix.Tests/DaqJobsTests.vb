@@ -297,6 +297,12 @@ Public Class DaqJobsTests
                    Assert.Equal(2, CInt(StopMode))
                    Assert.Equal(3, CInt(last_frame))
                    Assert.Equal({5L, 10L, 3L, 20L, 7L, 30L}, {multi_par(0, 0), multi_par(0, 1), multi_par(1, 0), multi_par(1, 1), multi_par(2, 0), multi_par(2, 1)})
+                   ' The settings dialog opens again after a protocol was loaded (and not started).
+                   MULTI_DAQ = False
+                   Using d As New DAQ_Settings()
+                       d.Show()
+                   End Using
+                   Assert.Equal(0L, multi_par(2, 0))
                End Sub)
     End Sub
 
