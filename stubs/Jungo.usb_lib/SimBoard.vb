@@ -40,6 +40,16 @@ Namespace Jungo.usb_lib
         Private spec(3)() As UInteger
         Private sums(3) As Long
         Private fwData As List(Of Byte), fwTotal, fwSum As Integer
+        ' Multiple measurements: the protocol (4004609F01FE..), its frames (idle s, preset), the
+        ' frame running (status 11 idle, 5 active; 20 finished, 18 stopped) and the spectra kept
+        ' of each finished frame, which later selects of a spectrum hand out one after another.
+        Private protoData As List(Of Byte), protocolLeft As Integer
+        Private ReadOnly frames As New List(Of Long())
+        Private ReadOnly kept As New List(Of UInteger()())
+        Private mFirst, mLast, mMode, mAct As Integer
+        Private idleEnd As Double
+        Private ReadOnly cursor() As Integer = {-1, -1, -1, -1}
+        Private setupHi As Integer
 
         Private Sub New()
             Put(&H32, 1, {&HF0, &H0, 40, &H3, 10})   ' FFFF - 4095 PWM steps, 4000 V, MUX + HV module, 100 ms
@@ -87,6 +97,7 @@ Namespace Jungo.usb_lib
             SyncLock Me
                 Advance()
                 Dim req As Integer = setup(1), reg As Integer = setup(2), idx As Integer = setup(4)
+                setupHi = setup(5)
                 Dim n As Integer = If(buffer Is Nothing, 0, Math.Min(size, buffer.Length))
                 If isRead Then
                     Dim data() As Byte = ReadReg(reg, idx)
@@ -114,6 +125,7 @@ Namespace Jungo.usb_lib
                 Advance()
                 Dim n As Integer = Math.Min(size, If(buffer Is Nothing, 0, buffer.Length))
                 Dim head() As UInteger = Header(selData \ 2), s() As UInteger = spec(selData)
+                If cursor(selData) >= 0 AndAlso cursor(selData) < kept.Count Then s = kept(cursor(selData))(selData)
                 For i As Integer = 0 To n \ 4 - 1
                     PutWord(buffer, 4 * i, If(i < 16, head(i), If(i < s.Length, s(i), 0UI)))
                 Next
@@ -134,6 +146,12 @@ Namespace Jungo.usb_lib
                     Return b
                 Case &H3001 : Return {smem}
                 Case &H3101 : Return fw
+                Case &H5301                              ' multiple measurements: first, last
+                    For i As Integer = 0 To 3 : cursor(i) = -1 : Next
+                    Return {CByte(mFirst), CByte(mLast)}
+                Case &H5401, &H5501                      ' frame setupHi: idle, preset
+                    Dim f As Long = If(setupHi >= 1 AndAlso setupHi <= frames.Count, frames(setupHi - 1)(If(reg = &H54, 0, 1)), 0)
+                    Return {CByte((f >> 24) And &HFF), CByte((f >> 16) And &HFF), CByte((f >> 8) And &HFF), CByte(f And &HFF)}
             End Select
             Dim v() As Byte = Nothing
             Return If(regs.TryGetValue((reg << 8) Or idx, v), v, New Byte() {})
@@ -160,6 +178,7 @@ Namespace Jungo.usb_lib
                 Case &HA001, &HA101, &HA201, &HA301 : Put(reg - &H40, 1, d)  ' presets, modes
                 Case &HA401 : Put(&H80, 1, d)                     ' protocol file name
                 Case &HB001 : Firmware(d)
+                Case &H6001 : Protocol(d)
             End Select
         End Sub
 
@@ -167,7 +186,9 @@ Namespace Jungo.usb_lib
         Private Sub Command(ByVal reg As Integer, ByVal idx As Integer)
             Select Case reg
                 Case &H10 : Daq(idx)
-                Case &H20, &H21 : selData = Math.Max(0, Math.Min(3, idx - 1))
+                Case &H20, &H21
+                    selData = Math.Max(0, Math.Min(3, idx - 1))
+                    If kept.Count > 0 AndAlso (status = 18 OrElse status = 20) Then cursor(selData) = (cursor(selData) + 1) Mod kept.Count
                 Case &H30 : smem = &HFF : regs.Remove(&H4301)     ' reset serial memory
                 Case &H31 : If (smem >> 4) = &HF Then smem = &H1F ' set serial memory
                 Case &H40 : Clear(2 * selDet + idx - 1)           ' 01 energy, 02 position spectrum
@@ -253,16 +274,46 @@ Namespace Jungo.usb_lib
             End If
             Reset()
         End Sub
+
+        ' Chunks of 4004609F01FE..: a 4-byte header (chunk count, first and last frame, stop mode
+        ' - 1 in the high nibble), then per frame the preset (4 bytes, 10 ms in time modes) and,
+        ' unless the input trigger starts the frames, the idle time in s (2 bytes).
+        Private Sub Protocol(ByVal d() As Byte)
+            If protoData Is Nothing OrElse protocolLeft <= 0 Then
+                protoData = New List(Of Byte)(d) : protocolLeft = If(d.Length > 0, CInt(d(0)), 0)
+            Else
+                protoData.AddRange(d)
+            End If
+            protocolLeft -= 1
+            If protocolLeft > 0 Then Return
+            frames.Clear()
+            If protoData.Count < 4 Then Return
+            mFirst = protoData(1) : mLast = protoData(2) : mMode = (protoData(3) >> 4) + 1
+            Dim stride As Integer = If((RegByte(&H5201, 0) And 3) = 1, 4, 6)
+            For p As Integer = 4 To protoData.Count - stride Step stride
+                Dim idle As Long = If(stride = 6, (CLng(protoData(p + 4)) << 8) Or protoData(p + 5), 0)
+                frames.Add({idle, Value({protoData(p), protoData(p + 1), protoData(p + 2), protoData(p + 3)})})
+            Next
+        End Sub
+
+        ' The next frame's idle time begins, or the series is finished.
+        Private Sub NextFrame(ByVal t As Double)
+            If mAct >= frames.Count Then status = 20 : Return
+            status = 11 : idleEnd = t + frames(mAct)(0)
+        End Sub
 #End Region
 
 #Region "Acquisition"
         Private Sub Daq(ByVal cmd As Integer)
             Select Case cmd
-                Case 1 : status = 1                                           ' start
-                Case 3 : status = 0 : realTime = 0 : Resize()                 ' restart: clear all
+                Case 1                                                        ' start
+                    status = 1
+                    If frames.Count > 0 Then mAct = 0 : kept.Clear() : NextFrame(clock.Elapsed.TotalSeconds)
+                Case 3 : status = 0 : realTime = 0 : Resize() : frames.Clear() : kept.Clear()   ' restart: clear all
                 Case 4 : If status = 2 OrElse status = 4 Then status = If(status = 2, resumeStatus, 1)
                 Case 5                                                        ' stop (pause)
                     If status = 1 OrElse status = 3 OrElse status = 6 Then resumeStatus = status : status = 2
+                    If status = 5 OrElse status = 11 Then status = 18         ' multiple measurements stopped
                 Case 6 : status = 6 : trigAt = clock.Elapsed.TotalSeconds + 1 ' input trigger after 1 s
             End Select
         End Sub
@@ -290,8 +341,10 @@ Namespace Jungo.usb_lib
             Dim t As Double = clock.Elapsed.TotalSeconds, dt As Double = t - lastT
             lastT = t
             If status = 6 AndAlso t >= trigAt Then status = 3 : dt = Math.Min(dt, t - trigAt)
-            If status <> 1 AndAlso status <> 3 Then Return
+            If status = 11 AndAlso t >= idleEnd Then status = 5 : dt = t - idleEnd : realTime = 0 : Resize()
+            If status <> 1 AndAlso status <> 3 AndAlso status <> 5 Then Return
             Dim done As Boolean, limit As Double = stopTime / If(liveMode, LiveFraction(0), 1)
+            If status = 5 Then limit = If(mMode < 3, frames(mAct)(1) / 100.0, Double.MaxValue)
             If realTime + dt >= limit Then dt = Math.Max(0, limit - realTime) : done = True
             realTime += dt
             For d As Integer = 0 To 1
@@ -303,7 +356,12 @@ Namespace Jungo.usb_lib
                     If AddEvent(d) Then done = True : Exit For
                 Next
             Next
-            If done Then status = 4
+            If status = 5 AndAlso mMode >= 3 Then done = sums(mMode - 3) >= frames(mAct)(1)
+            If done AndAlso status = 5 Then
+                kept.Add(CType(spec.Clone(), UInteger()())) : mAct += 1 : NextFrame(t)
+            ElseIf done Then
+                status = 4
+            End If
         End Sub
 
         ' One event of detector d: a Gaussian line on a falling background in energy; inside the
@@ -331,7 +389,7 @@ Namespace Jungo.usb_lib
 
         ' Words 0..15 of detector d's header (0-based; the programs call them ParWord 1..16).
         Private Function Header(ByVal d As Integer) As UInteger()
-            Dim w(15) As UInteger, running As Boolean = (status = 1 OrElse status = 3)
+            Dim w(15) As UInteger, running As Boolean = (status = 1 OrElse status = 3 OrElse status = 5)
             Dim live As Double = LiveFraction(d)
             ' Rates count per integration period (rate average x 10 ms) unless the clock flag says per second.
             Dim perPeriod As Double = If((RegByte(&H3202, 0) And 1) = 1, 1, RegByte(&H3201, 4) / 100.0)
@@ -339,6 +397,11 @@ Namespace Jungo.usb_lib
             w(2) = CUInt(sums(2 * d) And &HFFFFFFFFL) : w(3) = CUInt(sums(2 * d) >> 32)
             w(4) = CUInt(sums(2 * d + 1) And &HFFFFFFFFL) : w(5) = CUInt(sums(2 * d + 1) >> 32)
             w(7) = Clip(stopTime * 100.0)                                 ' preset of the frame, 10 ms
+            If frames.Count > 0 Then                                      ' frames | frame - 1 | idle s
+                Dim f As Integer = Math.Min(mAct, frames.Count - 1)
+                w(6) = (CUInt(frames.Count) << 24) Or (CUInt(f) << 16) Or CUInt(Math.Max(0, Math.Min(&HFFFF, Math.Ceiling(idleEnd - clock.Elapsed.TotalSeconds))))
+                w(7) = CUInt(frames(f)(1))
+            End If
             w(8) = r : w(9) = r                                           ' ADC rate, energy rate
             w(10) = Clip(r * If(sums(2 * d) > 0, sums(2 * d + 1) / CDbl(sums(2 * d)), 1))   ' position rate
             w(11) = r                                                     ' detector rate

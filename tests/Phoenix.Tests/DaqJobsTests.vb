@@ -323,4 +323,45 @@ Public Class DaqJobsTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Multiple_measurements_run_their_frames_and_save_them_when_finished()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       ' Two frames of 1 s idle and 1 s real time, energy saved.
+                       StopMode = 1 : TrigMode = 0 : save_typ = 1 : daq_saved = False
+                       ReDim multi_par(1, 1)
+                       multi_par(0, 0) = 1 : multi_par(0, 1) = 1 : multi_par(1, 0) = 1 : multi_par(1, 1) = 1
+                       first_frame = 1 : last_frame = 2 : MULTI_DAQ = True
+                       Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "i4_multi")
+                       IO.Directory.CreateDirectory(dir)
+                       Dim info As String = Nothing
+                       ' The save dialog would ask for a base name: give it one and save.
+                       OnDialog(Of File_Select)(Sub(fs)
+                                                    info = fs.txt_Info.Text
+                                                    Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+                                                    GetType(File_Select).GetField("SelectedPath", flags).SetValue(fs, dir)
+                                                    GetType(File_Select).GetField("SelectedFile", flags).SetValue(fs, "run")
+                                                    GetType(File_Select).GetMethod("SaveMultiDaq", flags).Invoke(fs, Nothing)
+                                                    fs.Close()
+                                                End Sub)
+                       DAQ_Restart()
+                       main.Timer_Refresh.Enabled = True
+                       Assert.True(Ui.Pump(1500, Function() main.TSS_lbl_info.Text.Contains("Multiple DAQs: no. 1 of 2")), main.TSS_lbl_info.Text)
+                       Assert.True(Ui.Pump(6000, Function() info IsNot Nothing), main.TSS_lbl_info.Text)
+                       Assert.Contains("High-VoltagePSD1", info)
+                       Assert.Contains("002", info)
+                       Dim e1 = IO.File.ReadAllLines(IO.Path.Combine(dir, "run_001.egy"))
+                       Dim e2 = IO.File.ReadAllLines(IO.Path.Combine(dir, "run_002.egy"))
+                       Assert.True(IO.File.Exists(IO.Path.Combine(dir, "run.inf")))
+                       Assert.Equal("-1", e1(0))
+                       Assert.NotEqual(e1, e2)
+                       Assert.InRange(e1.Skip(1).Take(EgyBins).Sum(Function(v) CLng(v)), 3000L, 4100L)
+                       Assert.False(MULTI_DAQ)
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
 End Class
