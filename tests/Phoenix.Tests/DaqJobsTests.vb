@@ -364,4 +364,60 @@ Public Class DaqJobsTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Multi_stop_button_ends_the_series_and_offers_to_save_it()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       StopMode = 1 : TrigMode = 0 : save_typ = 1 : daq_saved = False
+                       ReDim multi_par(1, 1)
+                       multi_par(0, 0) = 1 : multi_par(0, 1) = 60 : multi_par(1, 0) = 1 : multi_par(1, 1) = 60
+                       first_frame = 1 : last_frame = 2 : MULTI_DAQ = True
+                       Dim offered As Boolean
+                       OnDialog(Of File_Select)(Sub(fs)
+                                                    offered = True
+                                                    fs.Close()
+                                                End Sub)
+                       DAQ_Restart()
+                       main.Timer_Refresh.Enabled = True
+                       Assert.True(main.TSB_MultiStop.Visible)
+                       Assert.True(Ui.Pump(2500, Function() daq_status = 5), CStr(daq_status))
+                       Ui.Answer = DialogResult.Yes
+                       main.TSB_MultiStop.PerformClick()
+                       Ui.Answer = DialogResult.OK
+                       Assert.False(MULTI_DAQ)
+                       Assert.True(Ui.Pump(1500, Function() offered), main.TSS_lbl_info.Text)
+                       Assert.Equal(18, CInt(daq_status))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Erase_energy_clears_only_energy_and_repeat_continues_to_the_doubled_preset()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       StopMode = 1 : StopTime = 1 : TrigMode = 0 : daq_saved = True : save_typ = 1
+                       main.TSB_DAQStart.PerformClick()
+                       Assert.True(Ui.Pump(2500, Function() daq_status = 4))
+                       Ui.Answer = DialogResult.Yes
+                       main.TSM_Acqu_EraseEgy.PerformClick()
+                       Ui.Answer = DialogResult.OK
+                       Assert.Contains(Ui.Boxes, Function(b) b.Contains("Erase Energy Spectrum without saving data?"))
+                       Assert.Equal(0.0, CDbl(child_property(1).sum_cts))
+                       Assert.Equal(0L, Egy1Sum())
+                       Transfer_POS1(raw_data(2))
+                       Assert.True(child_property(2).sum_cts > 0)
+                       main.TSB_DAQRepeat.PerformClick()
+                       Assert.Equal(1, CInt(repeat_no))
+                       Assert.True(Ui.Pump(2500, Function() daq_status = 4 AndAlso child_property(1).sum_cts > 0), CStr(daq_status))
+                       Assert.Equal(200L, CLng(PresetActFrame))     ' the board's preset: 2 s in 10 ms
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
 End Class
