@@ -420,4 +420,25 @@ Public Class DaqJobsTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Restart_button_shown_by_its_menu_item_restarts_without_asking()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       StopMode = 1 : StopTime = 60 : TrigMode = 0 : daq_saved = False
+                       main.TSM_Acqu_RestartButton.PerformClick()
+                       Assert.True(main.TSB_Restart.Visible)
+                       Assert.Contains(Ui.Boxes, Function(b) b.Contains("DATA WILL NOT BE SAVED!"))
+                       Ui.Boxes.Clear()
+                       main.TSB_Restart.PerformClick()
+                       Assert.Empty(Ui.Boxes)
+                       Assert.Equal(1, CInt(daq_status))
+                       main.TSM_Acqu_RestartButton.PerformClick()
+                       Assert.False(main.TSB_Restart.Visible)
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
 End Class
