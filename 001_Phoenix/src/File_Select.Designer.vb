@@ -5,10 +5,33 @@ Partial Class File_Select
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' The dialog disposes itself while ShowDialog runs. Mono never ends a modal loop whose
+        ' form has lost its handle, so the dialog is closed here, which ends ShowDialog, and is
+        ' disposed once the program is idle again.
+        If disposing AndAlso Modal AndAlso Visible Then
+            dispose_pending = True
+            Close()
+            Exit Sub
+        End If
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
         MyBase.Dispose(disposing)
+    End Sub
+
+    Private dispose_pending As Boolean
+
+    Protected Overrides Sub OnHandleDestroyed(ByVal e As System.EventArgs)
+        MyBase.OnHandleDestroyed(e)
+        If dispose_pending Then
+            dispose_pending = False
+            AddHandler Application.Idle, AddressOf DisposeWhenIdle
+        End If
+    End Sub
+
+    Private Sub DisposeWhenIdle(ByVal sender As Object, ByVal e As System.EventArgs)
+        RemoveHandler Application.Idle, AddressOf DisposeWhenIdle
+        Dispose()
     End Sub
 
     'Required by the Windows Form Designer

@@ -52,14 +52,11 @@ Public Class File_Select
 
         ' On cancel, SelectedPath and SelectedFile stay unchanged.
         If MdiMain.SaveFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Dim Pos As Integer
             Dim SelectedPathAndFile As String = MdiMain.SaveFileDialog.FileName
             Dim Path As String = System.IO.Path.GetDirectoryName(SelectedPathAndFile)
             SelectedPath = Path
-            ' LastIndexOf is zero-based and Mid one-based, so Pos + 2 is the first character after
-            ' the last backslash. For "C:\d\run.egy" Pos is 4, and Mid from 6 gives "run.egy".
-            Pos = SelectedPathAndFile.LastIndexOf("\")
-            SelectedFile = Mid(SelectedPathAndFile, Pos + 2, SelectedPathAndFile.Length)
+            ' The name after the last separator of the system: "C:\d\run.egy" gives "run.egy".
+            SelectedFile = System.IO.Path.GetFileName(SelectedPathAndFile)
         End If
     End Sub
 
@@ -901,7 +898,7 @@ Public Class File_Select
 
                 If Not (file_handle = vbNo) Then
 
-                    Dim my_file As New System.IO.StreamWriter(tmp_str1, True, System.Text.Encoding.ASCII)
+                    Dim my_file As New System.IO.StreamWriter(tmp_str1, False, System.Text.Encoding.ASCII)
 
                     If mux_psd1_active > 0 Then
                         my_file.WriteLine("-1")
@@ -932,7 +929,7 @@ Public Class File_Select
 
                 If Not (file_handle = vbNo) Then
 
-                    Dim my_file As New System.IO.StreamWriter(tmp_str1, True, System.Text.Encoding.ASCII)
+                    Dim my_file As New System.IO.StreamWriter(tmp_str1, False, System.Text.Encoding.ASCII)
 
                     If mux_psd1_active > 0 Then
                         my_file.WriteLine("-1")
