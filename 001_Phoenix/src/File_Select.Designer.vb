@@ -7,7 +7,7 @@ Partial Class File_Select
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         ' The dialog disposes itself while ShowDialog runs. Mono never ends a modal loop whose
         ' form has lost its handle, so the dialog is closed here, which ends ShowDialog, and is
-        ' disposed once the program is idle again.
+        ' disposed once ShowDialog has returned.
         If disposing AndAlso Modal AndAlso Visible Then
             dispose_pending = True
             Close()
@@ -25,13 +25,8 @@ Partial Class File_Select
         MyBase.OnHandleDestroyed(e)
         If dispose_pending Then
             dispose_pending = False
-            AddHandler Application.Idle, AddressOf DisposeWhenIdle
+            MdiMain.BeginInvoke(New MethodInvoker(AddressOf Dispose))
         End If
-    End Sub
-
-    Private Sub DisposeWhenIdle(ByVal sender As Object, ByVal e As System.EventArgs)
-        RemoveHandler Application.Idle, AddressOf DisposeWhenIdle
-        Dispose()
     End Sub
 
     'Required by the Windows Form Designer

@@ -373,8 +373,8 @@ Public Class File_Select
             ctr As Integer
 
         ' Everything after the last dot becomes "hdr", so "C:\d\a.acd" gives "C:\d\a.hdr".
-        ' SelectedFile keeps this changed name afterwards. It is the file picked in the Explorer
-        ' dialog, not the list selection.
+        ' SelectedFile keeps this changed name afterwards. LoadCalcData sets it to the file it
+        ' loads, the list selection.
         pos_end = InStrRev(SelectedFile, ".")
         SelectedFile = Mid(SelectedFile, 1, pos_end) + "hdr"
 
@@ -448,9 +448,9 @@ Public Class File_Select
         Dim tmp_pos As Integer, InTmpPos As Integer
 
         Try
-            ' InStr finds the first dot of the whole path, and the name is cut there. For
-            ' "C:\d\run.egy" the file read is "C:\d\run.inf".
-            pos_end = InStr(SelectedFile, ".")
+            ' The name is cut at its last dot, so "C:\d.1\run.egy" reads "C:\d.1\run.inf".
+            ' LoadFileData sets SelectedFile to the file it loads, the list selection.
+            pos_end = InStrRev(SelectedFile, ".")
             SelectedFile = Mid(SelectedFile, 1, pos_end) + "inf"
             Dim my_file As New System.IO.StreamReader(SelectedFile)
 
@@ -515,12 +515,13 @@ Public Class File_Select
     Private Sub LoadCalcData(ByVal FileName As String)
         Dim new_win As Byte, data_type As Byte, _
             msg_string As String = "", tmp_string As String = ""
-        Dim ctr_row As Integer, ctr_col As Integer
+        Dim ctr_row As Integer, ctr_col As Integer = 1
         Dim max_y As Integer = 0, min_y As Integer
         Dim tmp_long As Long = 0
-        Dim dat_data(4097) As Integer
+        Dim dat_data(8192) As Integer
 
         ' The header is read first. data_type stays 0 when the header names no known type.
+        SelectedFile = FileName
         GetHeaderInfo(data_type, min_y, tmp_long)
         ' These tests follow the numeric order of the type constants: codes below EGY_2 count as
         ' PSD1 and codes above POS_1 as PSD2.
@@ -555,7 +556,9 @@ Public Class File_Select
 
             new_win = GetNewWinIdx()
             child_property(new_win).min_chan = 1
-            child_property(new_win).max_chan = ctr_col - 1
+            ' Channels are stored from 1, as SaveCalcData writes them from min_chan; the read of
+            ' the end of the file stored one more, a 0.
+            child_property(new_win).max_chan = ctr_col - 2
             child_property(new_win).max_y = max_y
             child_property(new_win).sum_cts = tmp_long
             child_property(new_win).min_y = min_y
@@ -961,9 +964,10 @@ Public Class File_Select
     Private Sub LoadFileData(ByVal FileName As String)
         Dim abschluss As Integer, msg_str As String
         Dim channel_ctr As Integer = 0, max_cts As Integer = 0, tmp_count As Long = 0
-        Dim dat_data(4097) As Integer, tmp_data(4097) As Integer
+        Dim dat_data(8192) As Integer, tmp_data(8192) As Integer
         Dim data_typ As Byte, new_win As Byte
 
+        SelectedFile = FileName
         Try
             Dim my_file As New System.IO.StreamReader(FileName)
             msg_str = my_file.ReadLine()
@@ -1042,7 +1046,7 @@ Public Class File_Select
                     End If
                 End If
 
-                msg_str = my_file.ReadLine
+                ' msg_str holds the -2 line that ended the PSD1 block, or Nothing at the end.
                 If CInt(msg_str) = -2 Then
                     If UCase(Mid(FileName, FileName.Length - 2, 1)) = "P" Then
                         data_typ = POS_2
@@ -1192,6 +1196,8 @@ Public Class File_Select
                     End If
                 End If
 
+                ' The first line, read to look for a marker, is the first value: read it again.
+                my_file.BaseStream.Position = 0 : my_file.DiscardBufferedData()
                 Do Until msg_str Is Nothing
                     channel_ctr += 1
                     If (channel_ctr > 8192) Then Exit Do
