@@ -18,8 +18,7 @@ Public Class FileTests
                                If Not ready() Then Exit Sub
                                t.Stop()
                                t.Dispose()
-                               ' Run from a posted message rather than from the tick: Mono's file
-                               ' dialogs do not pump when opened from inside a timer tick.
+                               ' Run from a posted message, as a click is, not inside the tick.
                                Phoenix.My.MyProject.Forms.MdiMain.BeginInvoke(action)
                            End Sub
         t.Start()
