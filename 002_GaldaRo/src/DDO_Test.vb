@@ -1,6 +1,11 @@
 ''' <summary>
-''' Filled by the issue "GaldaRo: firmware download, print and the Tests menu".
+''' Tests > DDO Test, offered only for firmware type 5. The program's files say nothing of it but
+''' its name, so this is the plainest form: it opens and closes.
 ''' </summary>
 Public Class DDO_Test
-    Inherits System.Windows.Forms.Form
+
+    Private Sub cmd_close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_close.Click
+        Me.Close()
+    End Sub
+
 End Class

@@ -195,16 +195,15 @@ Partial Public Class Main_Cfg
             DLGFirmware.Show()
             Delay(100)
 
-            ' Integer assignment rounds the Double sum, and the second term is 1 whenever byt_cnt
-            ' + 7 is not zero. For example, 1000 bytes gives 1007 / 64 = 15.73, plus 1, which
-            ' rounds to 17 pages.
-            page_cnt = (byt_cnt + 7) / 64 + ((byt_cnt + 7) / Fix(byt_cnt + 7))
+            ' The 8-byte header and the data bytes fill 64-byte pages. For example, 1000 bytes
+            ' give 1007 \ 64 + 1 = 16 pages.
+            page_cnt = (byt_cnt + 7) \ 64 + 1
             pt_length = Hex(page_cnt).PadLeft(4, "0"c)
             pt_checksum = Hex(checksum).PadLeft(4, "0"c)
             pt_head = Hex(byt_cnt - 1).PadLeft(8, "0"c)
             ' The 16-hex-digit header holds 4 digits of page count, the lowest 4 digits of the
-            ' data-byte sum, and 8 digits of the last byte index. For example, 17 pages, a sum of
-            ' &H1A2B3 and 1000 bytes give "0011A2B3000003E7".
+            ' data-byte sum, and 8 digits of the last byte index. For example, 16 pages, a sum of
+            ' &H1A2B3 and 1000 bytes give "0010A2B3000003E7".
             fw_checksum = Mid(pt_length, pt_length.Length - 3, 4) & Mid(pt_checksum, pt_checksum.Length - 3, 4) & Mid(pt_head, pt_head.Length - 7, 8)
 
             ' Set Firmware-Info

@@ -564,7 +564,7 @@ Partial Public Class Main_Cfg
         TSM_FilePrint.Enabled = SMEM_OK
 
     End Sub
-    Private Sub Save_Config(ByVal cfg_file As String)
+    Friend Sub Save_Config(ByVal cfg_file As String)
 
         Dim ext_rm As Integer
         Dim ram As Integer
