@@ -56,16 +56,16 @@ Partial Class ADC_Test
         '
         'lbl_adc1
         '
+        Me.lbl_adc1.AutoSize = True
         Me.lbl_adc1.Location = New System.Drawing.Point(140, 35)
         Me.lbl_adc1.Name = "lbl_adc1"
-        Me.lbl_adc1.Size = New System.Drawing.Size(80, 13)
         Me.lbl_adc1.Text = "0"
         '
         'lbl_adc2
         '
+        Me.lbl_adc2.AutoSize = True
         Me.lbl_adc2.Location = New System.Drawing.Point(230, 35)
         Me.lbl_adc2.Name = "lbl_adc2"
-        Me.lbl_adc2.Size = New System.Drawing.Size(80, 13)
         Me.lbl_adc2.Text = "0"
         '
         'lbl_egy
@@ -77,16 +77,16 @@ Partial Class ADC_Test
         '
         'lbl_egy1
         '
+        Me.lbl_egy1.AutoSize = True
         Me.lbl_egy1.Location = New System.Drawing.Point(140, 57)
         Me.lbl_egy1.Name = "lbl_egy1"
-        Me.lbl_egy1.Size = New System.Drawing.Size(80, 13)
         Me.lbl_egy1.Text = "0"
         '
         'lbl_egy2
         '
+        Me.lbl_egy2.AutoSize = True
         Me.lbl_egy2.Location = New System.Drawing.Point(230, 57)
         Me.lbl_egy2.Name = "lbl_egy2"
-        Me.lbl_egy2.Size = New System.Drawing.Size(80, 13)
         Me.lbl_egy2.Text = "0"
         '
         'lbl_pos
@@ -98,16 +98,16 @@ Partial Class ADC_Test
         '
         'lbl_pos1
         '
+        Me.lbl_pos1.AutoSize = True
         Me.lbl_pos1.Location = New System.Drawing.Point(140, 79)
         Me.lbl_pos1.Name = "lbl_pos1"
-        Me.lbl_pos1.Size = New System.Drawing.Size(80, 13)
         Me.lbl_pos1.Text = "0"
         '
         'lbl_pos2
         '
+        Me.lbl_pos2.AutoSize = True
         Me.lbl_pos2.Location = New System.Drawing.Point(230, 79)
         Me.lbl_pos2.Name = "lbl_pos2"
-        Me.lbl_pos2.Size = New System.Drawing.Size(80, 13)
         Me.lbl_pos2.Text = "0"
         '
         'lbl_det
@@ -119,16 +119,16 @@ Partial Class ADC_Test
         '
         'lbl_det1
         '
+        Me.lbl_det1.AutoSize = True
         Me.lbl_det1.Location = New System.Drawing.Point(140, 101)
         Me.lbl_det1.Name = "lbl_det1"
-        Me.lbl_det1.Size = New System.Drawing.Size(80, 13)
         Me.lbl_det1.Text = "0"
         '
         'lbl_det2
         '
+        Me.lbl_det2.AutoSize = True
         Me.lbl_det2.Location = New System.Drawing.Point(230, 101)
         Me.lbl_det2.Name = "lbl_det2"
-        Me.lbl_det2.Size = New System.Drawing.Size(80, 13)
         Me.lbl_det2.Text = "0"
         '
         'cmd_close
