@@ -16,26 +16,25 @@ Partial Class Printing
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.PrintDoc = New System.Drawing.Printing.PrintDocument()
-        Me.PrintPreviewDlg = New System.Windows.Forms.PrintPreviewDialog()
-        Me.txt_cfg = New System.Windows.Forms.TextBox()
+        Me.PB_Page = New System.Windows.Forms.PictureBox()
         Me.cmd_print = New System.Windows.Forms.Button()
         Me.cmd_close = New System.Windows.Forms.Button()
+        CType(Me.PB_Page, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'txt_cfg
+        'PB_Page: the first page, drawn as PrintDoc prints it
         '
-        Me.txt_cfg.Location = New System.Drawing.Point(12, 12)
-        Me.txt_cfg.Name = "txt_cfg"
-        Me.txt_cfg.Size = New System.Drawing.Size(396, 340)
-        Me.txt_cfg.TabIndex = 0
-        Me.txt_cfg.Multiline = True
-        Me.txt_cfg.ReadOnly = True
-        Me.txt_cfg.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.txt_cfg.Font = New System.Drawing.Font("Courier New", 9.0!)
+        Me.PB_Page.BackColor = System.Drawing.Color.White
+        Me.PB_Page.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PB_Page.Location = New System.Drawing.Point(12, 12)
+        Me.PB_Page.Name = "PB_Page"
+        Me.PB_Page.Size = New System.Drawing.Size(396, 560)
+        Me.PB_Page.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
+        Me.PB_Page.TabStop = False
         '
         'cmd_print
         '
-        Me.cmd_print.Location = New System.Drawing.Point(252, 365)
+        Me.cmd_print.Location = New System.Drawing.Point(252, 585)
         Me.cmd_print.Name = "cmd_print"
         Me.cmd_print.Size = New System.Drawing.Size(75, 23)
         Me.cmd_print.TabIndex = 1
@@ -43,22 +42,18 @@ Partial Class Printing
         '
         'cmd_close
         '
-        Me.cmd_close.Location = New System.Drawing.Point(333, 365)
+        Me.cmd_close.Location = New System.Drawing.Point(333, 585)
         Me.cmd_close.Name = "cmd_close"
         Me.cmd_close.Size = New System.Drawing.Size(75, 23)
         Me.cmd_close.TabIndex = 2
         Me.cmd_close.Text = "&Close"
         '
-        'PrintPreviewDlg
-        '
-        Me.PrintPreviewDlg.Document = Me.PrintDoc
-        '
         'Printing
         '
-        Me.ClientSize = New System.Drawing.Size(420, 400)
+        Me.ClientSize = New System.Drawing.Size(420, 620)
         Me.Controls.Add(Me.cmd_close)
         Me.Controls.Add(Me.cmd_print)
-        Me.Controls.Add(Me.txt_cfg)
+        Me.Controls.Add(Me.PB_Page)
         Me.CancelButton = Me.cmd_close
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
@@ -67,13 +62,13 @@ Partial Class Printing
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = " Print Configuration"
+        CType(Me.PB_Page, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents PrintDoc As System.Drawing.Printing.PrintDocument
-    Friend WithEvents PrintPreviewDlg As System.Windows.Forms.PrintPreviewDialog
-    Friend WithEvents txt_cfg As System.Windows.Forms.TextBox
+    Friend WithEvents PB_Page As System.Windows.Forms.PictureBox
     Friend WithEvents cmd_print As System.Windows.Forms.Button
     Friend WithEvents cmd_close As System.Windows.Forms.Button
 End Class

@@ -78,27 +78,30 @@ Public Class GaldaRoToolsTests
     End Sub
 
     <Fact>
-    Public Sub Print_shows_the_configuration_and_its_preview()
+    Public Sub Print_shows_the_configuration_page_and_reports_a_missing_printer()
         Ui.Run(Sub()
                    Dim main = GaldaRoApp.Start(board:=True)
                    main.TSM_FilePrint.PerformClick()
                    Dim prn = Application.OpenForms.OfType(Of GaldaRo.Printing)().Single()
-                   Dim text = prn.txt_cfg.Text
+                   Dim text = String.Join(vbLf, prn.cfg_lines)
                    Assert.Contains("SER_NO=" & Serial_No, text)
                    Assert.Contains("FW_REV=" & FW_String, text)
                    Assert.Contains("LIFE_CORRECTION=" & main.HSC_deadtime.Value, text)
                    Assert.Contains("HVM_MAXVAL=" & main.HSc_HVM_Max.Value, text)
                    Assert.Contains("HVC_PARA=" & main.HSC_StartCounts.Value * 100, text)
-                   ' The preview opens; here, with no printer, it says so instead of showing the page.
-                   Dim previewed As Boolean
-                   GaldaRoApp.OnDialog(Of PrintPreviewDialog)(Sub(d)
-                                                              previewed = (d.Document Is prn.PrintDoc)
-                                                              Ui.Pump(300)
-                                                              d.Close()
-                                                          End Sub)
+                   ' The page shown: its lines of text are inked.
+                   Dim page = CType(prn.PB_Page.Image, System.Drawing.Bitmap)
+                   Dim inked = 0
+                   For x = 80 To page.Width - 80 Step 2
+                       For y = 80 To 600 Step 2
+                           If page.GetPixel(x, y).GetBrightness() < 0.5 Then inked += 1
+                       Next
+                   Next
+                   Assert.True(inked > 200, inked.ToString)
+                   ' Print prints directly; here, with no printer, it says so and the dialog stays open.
                    prn.cmd_print.PerformClick()
-                   Assert.True(previewed)
-                   Assert.All(Ui.Boxes, Sub(b) Assert.Contains("No printers", b))
+                   Assert.Single(Ui.Boxes)
+                   Assert.True(prn.Visible)
                    prn.cmd_close.PerformClick()
                    GaldaRoApp.Close(main)
                End Sub)
