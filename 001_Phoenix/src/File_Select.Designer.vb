@@ -1,4 +1,4 @@
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+﻿<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class File_Select
     Inherits System.Windows.Forms.Form
 
@@ -6,11 +6,11 @@ Partial Class File_Select
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         ' The dialog disposes itself while ShowDialog runs. Mono never ends a modal loop whose
-        ' form has lost its handle, so the dialog is closed here, which ends ShowDialog, and is
-        ' disposed once ShowDialog has returned.
-        If disposing AndAlso Modal AndAlso Visible Then
+        ' form has lost its handle, so the dialog is closed here (unless it already was), which
+        ' ends ShowDialog, and is disposed once ShowDialog has returned.
+        If disposing AndAlso Modal Then
             dispose_pending = True
-            Close()
+            If Visible Then Close()
             Exit Sub
         End If
         If disposing AndAlso components IsNot Nothing Then

@@ -503,7 +503,7 @@ Public Class File_Select
             tmp_discr_lims(2) = child_property(idx).max_chan
             If (child_property(idx).data_typ = EGY_2) Then
                 tmp_discr_lims(3) = 1
-                tmp_discr_lims(4) = child_property(idx + 2).max_chan
+                tmp_discr_lims(4) = child_property(idx).max_chan
             End If
         End Try
     End Sub
@@ -668,6 +668,7 @@ Public Class File_Select
             Next
             ' If the user declined to overwrite, MULTI_DAQ stays set.
             MULTI_DAQ = False
+            MenueItems_MultiDaq()
             Me.Cursor = Cursors.Default
         End If
     End Sub

@@ -82,6 +82,7 @@ Partial Public Class MdiMain
                     res = res & "Download only possible with" & vbNewLine
                     res = res & "Hardware Configuration Program." & vbNewLine
                     MsgBox(res, MsgBoxStyle.Exclamation, " Firmware Update Mismatch")
+                    Timer_Refresh.Enabled = DEV_FLG
                     Exit Sub
                 End If
 
@@ -93,6 +94,7 @@ Partial Public Class MdiMain
                     res = res & "Loaded FW-Revision:   " & Convert.ToByte(Mid(my_fwstring, 2, 1), 16) & "." & Convert.ToByte(Mid(my_fwstring, 3, 2), 16) & vbNewLine
                     res = res & "FW-Revision in use: " & Convert.ToByte(Mid(test, 2, 1), 16) & "." & Convert.ToByte(Mid(test, 3, 2), 16) & vbNewLine
                     MsgBox(res, MsgBoxStyle.Exclamation, " Firmware Update Mismatch")
+                    Timer_Refresh.Enabled = DEV_FLG
                     Exit Sub
                 End If
             End If
@@ -104,10 +106,9 @@ Partial Public Class MdiMain
             DLGFirmware.Show()
             Delay(200)
 
-            ' The expression is (my_index + 7) / 64 + 1, because (my_index + 7) / Fix(my_index +
-            ' 7) is 1 for any positive count, and CInt rounds the sum. Example: 1000 bytes gives
-            ' 1007 / 64 + 1 = 16.73, so 17 packets.
-            Dim no_of_fw_packets As Integer = CInt((my_index + 7) / 64 + (my_index + 7) / Fix(my_index + 7))
+            ' The 8-byte header and the data bytes fill 64-byte packets. Example: 1000 bytes give
+            ' 1007 \ 64 + 1 = 16 packets.
+            Dim no_of_fw_packets As Integer = (my_index + 7) \ 64 + 1
             Dim no_of_fw As String = Hex(no_of_fw_packets).PadLeft(4, "0")
             Dim sum_of_fw As String = Hex(my_check).PadLeft(4, "0")
             Dim byteno_of_fw As String = Hex(my_index - 1).PadLeft(8, "0")
@@ -494,6 +495,7 @@ Partial Public Class MdiMain
         OpenFileDialog.RestoreDirectory = True                         'Set restore directory to true
         OpenFileDialog.ShowDialog()                                    'Show dialogue
         If OpenFileDialog.FileName = String.Empty Then
+            Timer_Refresh.Enabled = DEV_FLG
             Exit Sub
         End If
 

@@ -2,7 +2,8 @@
 ''' The running measurement's values as the program reads them, for both detectors: real time,
 ''' the rates of the rate meter (per second, as Display_Rate scales them), energy and position
 ''' counts, the high-voltage control's set and actual points and, with a board, the high voltage.
-''' While the dialog is open (the main refresh timer is off) it reads the parameters once a second.
+''' While the dialog is open (the main refresh timer is off) it reads the parameters and, with the
+''' spectra of the active detectors, their counts once a second.
 ''' </summary>
 Public Class OnlineData
 
@@ -12,7 +13,11 @@ Public Class OnlineData
     End Sub
 
     Private Sub Timer_Update_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer_Update.Tick
-        If DEV_FLG Then ReadDAQPara()
+        If DEV_FLG Then
+            ReadDAQPara()
+            If mux_psd1_active > 0 Then Transfer_EGY1(raw_data(1)) : Transfer_POS1(raw_data(2))
+            If mux_psd2_active > 0 Then Transfer_EGY2(raw_data(3)) : Transfer_POS2(raw_data(4))
+        End If
         Show_Values()
     End Sub
 

@@ -76,12 +76,13 @@ Public Class Printing
             Next
             If pts.Length > 1 Then g.DrawLines(Pens.Black, pts)
 
-            ' Channel range under the x axis, the largest value left of the y axis.
+            ' Channel range under the x axis, the largest and the smallest value (data are stored
+            ' above min_y) left of the y axis.
             g.DrawString(cp.min_chan.ToString, text_font, Brushes.Black, plot.Left, plot.Bottom + 4)
             Dim max_str As String = last.ToString
             g.DrawString(max_str, text_font, Brushes.Black, plot.Right - g.MeasureString(max_str, text_font).Width, plot.Bottom + 4)
-            g.DrawString(Format(If(cp.Log_Flg, Math.Exp(y_max) - 1, y_max), "#,##0"), text_font, Brushes.Black, area.Left, plot.Top)
-            g.DrawString("0", text_font, Brushes.Black, area.Left, plot.Bottom - 14)
+            g.DrawString(Format(If(cp.Log_Flg, Math.Exp(y_max) - 1, y_max) + cp.min_y, "#,##0"), text_font, Brushes.Black, area.Left, plot.Top)
+            g.DrawString(Format(cp.min_y, "#,##0"), text_font, Brushes.Black, area.Left, plot.Bottom - 14)
         End Using
     End Sub
 

@@ -1,4 +1,4 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 Imports Phoenix
 
 ''' <summary>
@@ -47,6 +47,29 @@ Public Class DaqJobsTests
                        Assert.True(Ui.Pump(4000, Function() main.TSS_lbl_info.Text.Contains("Measurement finished by: Real-Time")), main.TSS_lbl_info.Text)
                        Assert.True(child_property(1).sum_cts > paused)
                        Assert.Equal(4, CInt(daq_status))
+                   Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Online_data_counts_grow_while_the_dialog_is_open()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       StopMode = 1 : StopTime = 60 : TrigMode = 0 : daq_saved = True
+                       main.TSB_DAQStart.PerformClick()
+                       Dim counts As New List(Of String)
+                       OnDialog(Of OnlineData)(Sub(d)
+                                                   For n = 1 To 2
+                                                       Ui.Pump(1500)
+                                                       counts.Add(d.LV_Data.Items.Cast(Of ListViewItem)().First(Function(it) it.Text = "Energy counts").SubItems(1).Text)
+                                                   Next
+                                                   d.Close()
+                                               End Sub)
+                       main.TSM_Disp_OnLineData.PerformClick()
+                       Assert.NotEqual(counts(0), counts(1))
                    Finally
                        CloseIdle(main)
                    End Try
@@ -236,10 +259,13 @@ Public Class DaqJobsTests
         Ui.Run(Sub()
                    Dim main = PhoenixApp.Start(board:=True)
                    Try
-                       FirmwareUpdate(main, HexFile(200, "1111"))
+                       Dim old = USB_Ctrl_Trans("C00331CE01FE02")
+                       Dim newer = old.Substring(0, 1) & Hex(CInt("&H" & old.Substring(1)) + 1).PadLeft(3, "0"c)
+                       ' 1000 bytes: 16 packets of 64, where rounding 1007 / 64 + 1 would say 17.
+                       FirmwareUpdate(main, HexFile(1000, newer))
                        Assert.Equal("Firmware-Update successfully finished", main.TSS_lbl_info.Text)
                        Assert.True(Ui.Pump(5000, Function() DEV_FLG AndAlso main.TSS_lbl_USB.Text = " USB attached"), main.TSS_lbl_USB.Text)
-                       Assert.Equal("1111", USB_Ctrl_Trans("C00331CE01FE02"))
+                       Assert.Equal(newer, USB_Ctrl_Trans("C00331CE01FE02"))
                    Finally
                        CloseIdle(main)
                    End Try
@@ -252,8 +278,11 @@ Public Class DaqJobsTests
                    Dim main = PhoenixApp.Start(board:=True)
                    Try
                        Dim old = USB_Ctrl_Trans("C00331CE01FE02")
-                       FirmwareUpdate(main, HexFile(100, "2" & old.Substring(1)))
+                       daq_saved = True
+                       GaldaRoApp.AnswerFile(main.OpenFileDialog, HexFile(100, "2" & old.Substring(1)))
+                       main.TSM_Set_FWUpdate.PerformClick()
                        Assert.Contains(Ui.Boxes, Function(b) b.Contains("Different Firmware types!"))
+                       Assert.True(main.Timer_Refresh.Enabled)
                        Ui.Pump(500)
                        Assert.True(DEV_FLG)
                        Assert.Equal(old, USB_Ctrl_Trans("C00331CE01FE02"))
@@ -358,6 +387,9 @@ Public Class DaqJobsTests
                        Assert.NotEqual(e1, e2)
                        Assert.InRange(e1.Skip(1).Take(EgyBins).Sum(Function(v) CLng(v)), 3000L, 4100L)
                        Assert.False(MULTI_DAQ)
+                       Assert.Equal("&Break", main.TSM_Acqu_Break.Text)
+                       Assert.False(main.TSB_MultiStop.Visible)
+                       Assert.True(main.TSM_Set_HV.Enabled And main.TSM_Acqu_RestartButton.Enabled)
                    Finally
                        CloseIdle(main)
                    End Try

@@ -1,4 +1,4 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 Imports Phoenix
 
 ''' <summary>
@@ -158,12 +158,37 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub Cancel_in_the_open_dialogs_keeps_Phoenix_running_and_the_next_open_loads()
+        Dim file = Path.Combine(NewFolder(), "next.egy")
+        IO.File.WriteAllLines(file, {"-1", "4", "5"})
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=False)
+                   Try
+                       Dim form = CType(GetType(CommonDialog).GetField("form", BF).GetValue(main.OpenFileDialog), Form)
+                       For Each item In {main.TSM_FileOpenDAQ, main.TSM_FileCalc}
+                           Settle()
+                           WhenReady(Function() form.Visible,
+                                     Sub() CType(GetType(FileDialog).GetField("cancelButton", BF).GetValue(main.OpenFileDialog), Button).PerformClick())
+                           item.PerformClick()
+                       Next
+                       Open(main, main.TSM_FileOpenDAQ, file)
+                       Assert.True(WindowTitled("Loaded DAQ-Data from PSD1: " & file) > 0, String.Join("|", Ui.Boxes))
+                   Finally
+                       PhoenixApp.Close(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub A_two_detector_file_opens_both_blocks_with_the_limits_of_the_listed_file()
         Dim dir = NewFolder()
         Dim one = Path.Combine(dir, "one.egy"), two = Path.Combine(dir, "two.egy")
         IO.File.WriteAllLines(one, {"-1", "4", "4"})
         IO.File.WriteAllText(Path.Combine(dir, "one.inf"), "PSD1 Lower Limit: 1" & vbCrLf & "PSD1 Upper Limit: 2" & vbCrLf & "Stop Condition (Pre-Set): Real-Time")
         IO.File.WriteAllLines(two, {"-1", "5", "7", "9", "-2", "1", "2", "3"})
+        ' No .inf beside it: the limits default to the first and last channel of each block.
+        Dim bare = Path.Combine(dir, "bare.egy")
+        IO.File.WriteAllLines(bare, {"-1", "5", "7", "9", "-2", "1", "2"})
         IO.File.WriteAllLines(Path.Combine(dir, "two.inf"), {"Energy-Discriminator Limits",
             "     PSD1 Lower Limit: 2", "     PSD1 Upper Limit: 3", "     PSD2 Lower Limit: 1", "     PSD2 Upper Limit: 2", "",
             "Multiplexer", "     PSD1: 10msec.", "", "Stop Condition (Pre-Set): Real-Time"})
@@ -179,6 +204,13 @@ Public Class FileTests
                        Assert.Equal({1, 2, 3}, Channels(psd2))
                        Assert.Equal(EGY_2, child_property(psd2).data_typ)
                        Assert.Equal({2, 3, 1, 2}, {child_property(psd1).lo_limit, child_property(psd1).up_limit,
+                                                   child_property(psd2).lo_limit, child_property(psd2).up_limit})
+
+                       Open(main, main.TSM_FileOpenDAQ, bare)
+                       psd1 = WindowTitled("Loaded DAQ-Data from PSD1: " & bare)
+                       psd2 = WindowTitled("Loaded DAQ-Data from PSD2: " & bare)
+                       Assert.True(psd1 > 0 And psd2 > 0, String.Join("|", Ui.Boxes))
+                       Assert.Equal({1, 3, 1, 2}, {child_property(psd1).lo_limit, child_property(psd1).up_limit,
                                                    child_property(psd2).lo_limit, child_property(psd2).up_limit})
                    Finally
                        PhoenixApp.Close(main)
@@ -283,28 +315,43 @@ Public Class FileTests
                End Sub)
     End Sub
 
+    ''' <summary>The page that Print shows for the active window; the dialog is then closed.</summary>
+    Private Shared Function PrintedPage(ByVal main As MdiMain) As System.Drawing.Bitmap
+        Dim page As System.Drawing.Bitmap = Nothing
+        WhenReady(Function() Shown(Of Printing)() IsNot Nothing,
+                  Sub()
+                      Dim dlg = Shown(Of Printing)()
+                      page = CType(dlg.PB_Page.Image.Clone(), System.Drawing.Bitmap)
+                      dlg.Button_Close.PerformClick()
+                  End Sub)
+        main.TSB_Print.PerformClick()
+        Return page
+    End Function
+
     <Fact>
     Public Sub Print_shows_the_page_of_the_active_window_and_closes()
         Ui.Run(Sub()
                    Dim main = PhoenixApp.Start(board:=False)
                    Try
                        graphs(2).Activate()
+                       Dim page = PrintedPage(main)
                        Dim inked = 0
-                       WhenReady(Function() Shown(Of Printing)() IsNot Nothing,
-                                 Sub()
-                                     Dim dlg = Shown(Of Printing)()
-                                     Dim page = CType(dlg.PB_Page.Image, System.Drawing.Bitmap)
-                                     ' The spectrum's area: below the title and info lines.
-                                     For x = 150 To page.Width - 100 Step 2
-                                         For y = 200 To 600 Step 2
-                                             If page.GetPixel(x, y).GetBrightness() < 0.5 Then inked += 1
-                                         Next
-                                     Next
-                                     dlg.Button_Close.PerformClick()
-                                 End Sub)
-                       main.TSB_Print.PerformClick()
+                       ' The spectrum's area: below the title and info lines.
+                       For x = 150 To page.Width - 100 Step 2
+                           For y = 200 To 600 Step 2
+                               If page.GetPixel(x, y).GetBrightness() < 0.5 Then inked += 1
+                           Next
+                       Next
                        Assert.True(inked > 100, inked.ToString)
                        Assert.Null(Shown(Of Printing)())
+
+                       ' Data stored above a negative minimum: the y axis labels, left of the plot,
+                       ' read from min_y up.
+                       child_property(2).min_y = -33
+                       Dim shifted = PrintedPage(main)
+                       child_property(2).min_y = 0
+                       Assert.True(Enumerable.Range(160, 400).Any(Function(y) Enumerable.Range(80, 50).Any(
+                                       Function(x) page.GetPixel(x, y) <> shifted.GetPixel(x, y))))
                    Finally
                        PhoenixApp.Close(main)
                    End Try
