@@ -620,11 +620,11 @@ Partial Public Class Main_Cfg
                 ' keeps the current settings.
                 If Serial_No <> Ser_No Then
                     Read_Para()
-                    ' Form items are refreshed only once AppRunning_FLG is set.
-                    If AppRunning_FLG Then
-                        Set_Form_Items()
-                        Show_Status()
-                    End If
+                End If
+                ' Form items follow the login of each attach, once AppRunning_FLG is set.
+                If AppRunning_FLG Then
+                    Set_Form_Items()
+                    Show_Status()
                 End If
                 Serial_No = Ser_No
             End If

@@ -21,7 +21,7 @@ Partial Public Class Main_Cfg
         ' The file stores dead time in tenths of a microsecond, so 25 shows as "2.5 µs".
         lbl_deadtime.Text = Format(sval / 10, "0.0") & " µs"
 
-        sval = Get_Cfg_Data(cfg_file, 1, "DEADTIME", "Live-Time Calculation", 10000, 0) : If sval > 0 Then HSc_RateAvg.Value = sval
+        sval = Get_Cfg_Data(cfg_file, 1, "DEADTIME", "Live-Time Calculation", 255, 1) : If sval > 0 Then HSc_RateAvg.Value = sval
         ' The file stores the averaging time in 10 ms steps, so 50 shows as "500 ms". The "###"
         ' format prints no digits for 0, which leaves only " ms".
         lbl_RateAvg.Text = Format(sval * 10, "###") & " ms"
@@ -59,7 +59,7 @@ Partial Public Class Main_Cfg
 
         '-- HVM -------------------------
 
-        sval = Get_Cfg_Data(cfg_file, 1, "HVM_MAX", "HVM_MAXVAL", 50, 30)
+        sval = Get_Cfg_Data(cfg_file, 1, "HVM_MAX", "HVM_MAXVAL", 60, 10)
         ' The scroll bar is moved only for a positive value. Both labels below still use the value
         ' read from the file.
         If sval > 0 Then HSc_HVM_Max.Value = sval
@@ -71,7 +71,7 @@ Partial Public Class Main_Cfg
 
         '-- HVC-Parameter --
 
-        sval = Get_Cfg_Data(cfg_file, 1, "HVC_PAR", "HVC_PARA", 65535, 0)
+        sval = Get_Cfg_Data(cfg_file, 1, "HVC_PAR", "HVC_PARA", 60000, 1000)
         ' The scroll bar holds counts / 100. Assigning the Double result rounds it, so 1250 sets
         ' 12, and the first scroll then relabels it as 1,200.
         If sval > 0 Then HSC_StartCounts.Value = sval / 100
@@ -80,7 +80,7 @@ Partial Public Class Main_Cfg
 
         ' Fields 2 and 3 of the same HVC_PARA entry hold the sensitivity and the peak mode. CByte
         ' throws if a value lies outside 0 to 255.
-        sval = Get_Cfg_Data(cfg_file, 2, "HVC_PAR", "HVC_PARA", 255, 0)
+        sval = Get_Cfg_Data(cfg_file, 2, "HVC_PAR", "HVC_PARA", 50, 0)
         sval1 = CByte(sval)
 
         sval = Get_Cfg_Data(cfg_file, 3, "HVC_PAR", "HVC_PARA", 255, 0)

@@ -156,6 +156,8 @@ Public Class GaldaRoTests
         Ui.Run(Sub()
                    Dim main = GaldaRoApp.Start(board:=True)
                    Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "galdaro_" & Guid.NewGuid().ToString("N") & ".cfg")
+                   ' 5,500 V: within the scroll bar's 1,000 to 6,000 V.
+                   GaldaRoApp.Scroll(main.HSc_HVM_Max, 55)
                    Dim dt = main.HSC_deadtime.Value, hv = main.HSc_HVM_Max.Value, mem2 = main.RBut_Mem2.Checked
                    GaldaRoApp.AnswerFile(main.SaveFileDlg, path)
                    main.TSM_File_SaveConfig.PerformClick()
@@ -180,15 +182,19 @@ Public Class GaldaRoTests
         Ui.Run(Sub()
                    Dim main = GaldaRoApp.Start(board:=True)
                    Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "galdaro_" & Guid.NewGuid().ToString("N") & ".cfg")
-                   Dim dt = main.HSC_deadtime.Value, hv = main.HSc_HVM_Max.Value
+                   Dim dt = main.HSC_deadtime.Value, hv = main.HSc_HVM_Max.Value, avg = main.HSc_RateAvg.Value
                    GaldaRoApp.AnswerFile(main.SaveFileDlg, path)
                    main.TSM_File_SaveConfig.PerformClick()
-                   IO.File.WriteAllLines(path, IO.File.ReadAllLines(path).Where(Function(l) Not l.StartsWith("LIFE_CORRECTION")))
+                   ' A live-time average beyond its scroll bar (1 to 255) is refused like a missing key.
+                   IO.File.WriteAllLines(path, IO.File.ReadAllLines(path).Where(Function(l) Not l.StartsWith("LIFE_CORRECTION")) _
+                                                 .Select(Function(l) If(l.StartsWith("Live-Time Calculation"), "Live-Time Calculation=300", l)))
                    main.HSc_HVM_Max.Value = 50
                    GaldaRoApp.AnswerFile(main.OpenFileDlg, path)
                    main.TSM_File_LoadConfig.PerformClick()
-                   Assert.Single(Ui.Boxes)
+                   Assert.Equal(2, Ui.Boxes.Count)
                    Assert.Contains("Key: LIFE_CORRECTION", Ui.Boxes(0))
+                   Assert.Contains("Key: Live-Time Calculation=300", Ui.Boxes(1))
+                   Assert.Equal(avg, main.HSc_RateAvg.Value)
                    Assert.Equal(dt, main.HSC_deadtime.Value)
                    Assert.Equal(hv, main.HSc_HVM_Max.Value)
                    IO.File.Delete(path)
@@ -264,12 +270,16 @@ Public Class GaldaRoTests
                    Dim main = GaldaRoApp.Start(board:=True)
                    Dim fw = main.TSS_lbl_Firmware.Text
                    main.TSS_lbl_Firmware.Text = ""
-                   PWD_FLG = False
-                   GaldaRoApp.AnswerLogin()
+                   ' Each attach asks for the login again: a wrong one locks the settings, the
+                   ' right one unlocks them.
+                   GaldaRoApp.AnswerLogin("wrong")
                    main.cmd_USB.PerformClick()
                    Assert.Equal(fw, main.TSS_lbl_Firmware.Text)
-                   Assert.True(PWD_FLG)
-                   Assert.Empty(Ui.Boxes)
+                   Assert.False(PWD_FLG Or main.GBox_Settings.Enabled)
+                   Assert.Contains("Wrong password!", Assert.Single(Ui.Boxes))
+                   GaldaRoApp.AnswerLogin()
+                   main.cmd_USB.PerformClick()
+                   Assert.True(PWD_FLG And main.GBox_Settings.Enabled)
                    GaldaRoApp.Close(main)
                End Sub)
     End Sub
