@@ -236,7 +236,8 @@ Partial Module Basic_Routines
 
         max_chan = cur_child.max_chan
         min_chan = cur_child.min_chan
-        zoom_idx = cur_child.Zoom_Idx
+        ' A window with Zoom_Idx 17 or above holds its own data.
+        zoom_idx = If(cur_child.Zoom_Idx >= MAX_WIN_IDX, hom_windx, cur_child.Zoom_Idx)
 
         ' num_chan is one less than the channel count. Channels 10 to 19 give 10 channels: the
         ' mean is sum_cts / 10 and the variance is over 9.
@@ -467,8 +468,8 @@ Partial Module Basic_Routines
                     Next
                     ' Word 7 packs three fields: top byte TotalNoFrames, next byte ActFrameNo - 1,
                     ' low 16 bits IdleTime. Example 0x03020010 gives 3 frames, frame 3, idle 16.
-                    TotalNoFrames = param_buffer(7) / 2 ^ 24
-                    ActFrameNo = CInt((param_buffer(7) - TotalNoFrames * 2 ^ 24) / 2 ^ 16) + 1
+                    TotalNoFrames = param_buffer(7) \ 2 ^ 24
+                    ActFrameNo = CInt((param_buffer(7) - TotalNoFrames * 2 ^ 24) \ 2 ^ 16) + 1
                     IdleTime = (param_buffer(7) - TotalNoFrames * 2 ^ 24 - (ActFrameNo - 1) * 2 ^ 16)
                     PresetActFrame = param_buffer(8)
 
@@ -480,7 +481,7 @@ Partial Module Basic_Routines
                     RealTime(0) = param_buffer(13)
                     ' High 16 bits are the target and low 16 bits the actual value; 0x00640032
                     ' gives target 100, actual 50.
-                    HVC_TargetVal(0) = param_buffer(14) / (2 ^ 16)
+                    HVC_TargetVal(0) = param_buffer(14) \ (2 ^ 16)
                     HVC_ActualVal(0) = param_buffer(14) - HVC_TargetVal(0) * 2 ^ 16
                     LiveEndTime(0) = param_buffer(15)
                     ' Only the low six bits of the last word form the status.
@@ -512,8 +513,8 @@ Partial Module Basic_Routines
                         param_buffer(7 + dat_fld_idx - 1) = temp_data_1
                         temp_data_1 = 0
                     Next
-                    TotalNoFrames = param_buffer(7) / 2 ^ 24
-                    ActFrameNo = CInt((param_buffer(7) - TotalNoFrames * 2 ^ 24) / 2 ^ 16) + 1
+                    TotalNoFrames = param_buffer(7) \ 2 ^ 24
+                    ActFrameNo = CInt((param_buffer(7) - TotalNoFrames * 2 ^ 24) \ 2 ^ 16) + 1
                     IdleTime = (param_buffer(7) - TotalNoFrames * 2 ^ 24 - (ActFrameNo - 1) * 2 ^ 16)
                     PresetActFrame = param_buffer(8)
 
@@ -523,7 +524,7 @@ Partial Module Basic_Routines
                     DET_Rate(1) = param_buffer(12)
 
                     RealTime(1) = param_buffer(13)
-                    HVC_TargetVal(1) = param_buffer(14) / (2 ^ 16)
+                    HVC_TargetVal(1) = param_buffer(14) \ (2 ^ 16)
                     HVC_ActualVal(1) = param_buffer(14) - HVC_TargetVal(1) * 2 ^ 16
                     LiveEndTime(1) = param_buffer(15)
                     daq_status = (param_buffer(16) And &H3FUL) '= 6(15) Up_DAQ_ctrl_reg3

@@ -236,13 +236,13 @@ Partial Module Basic_Routines
                                 ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 If detector_type = 2 Then             'single detector
                                     ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
-                                    tb = Format(2 * PI * vec_length, " ##0.00e-0 ")
-                                    mark_txt(elem) = mark_names(elem) & tb & "nm-1 /" & ch
+                                    tb = If(vec_length <> 0.0, Format(2 * PI / vec_length, " ##0.00e-0 ") & "nm", "n.a.")
+                                    mark_txt(elem) = mark_names(elem) & tb & " /" & ch
 
                                 ElseIf detector_type = 4 And PSD_AlignMode = 2 Then
                                     ScatteringVector_Length(chan_limit, det2_offset, lkj_pub, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
-                                    tb = Format(2 * PI * vec_length, " ##0.000 ")
-                                    mark_txt(elem) = mark_names(elem) & tb & "nm-1 /" & ch
+                                    tb = If(vec_length <> 0.0, Format(2 * PI / vec_length, " ##0.000 ") & "nm", "n.a.")
+                                    mark_txt(elem) = mark_names(elem) & tb & " /" & ch
 
                                 Else
                                     tb = Format(Chan_num, " ####")
@@ -264,8 +264,8 @@ Partial Module Basic_Routines
                                 If detector_type = 2 Then
                                     ' The single-detector path needs a nonzero pixel size before
                                     ' it can invert q.
-                                    If x_fact(0) <> 0 Then    'avoid division by zero
-                                        ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
+                                    If x_fact(0) <> 0 Then ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
+                                    If x_fact(0) <> 0 And vec_length <> 0.0 Then    'avoid division by zero
                                         vec_length = 1 / vec_length     'x=1/q
                                         ' Decimal places grow as the value shrinks: one at 100 or
                                         ' more, two below 100, three below 10. For example, 25.4
@@ -624,8 +624,8 @@ Partial Module Basic_Routines
                         ' ParWord(7) holds the total frames in its top byte, the active frame in
                         ' the next byte and the idle time in the low 16 bits. For example,
                         ' &H02030064 gives 2 frames, frame 4 (3 + 1) and idle time 100.
-                        TotalNoFrames = ParWord(7) / 2 ^ 24
-                        ActFrameNo = CInt((ParWord(7) - TotalNoFrames * 2 ^ 24) / 2 ^ 16) + 1  'added 1 to get range of 1 to ntf
+                        TotalNoFrames = ParWord(7) \ 2 ^ 24
+                        ActFrameNo = CInt((ParWord(7) - TotalNoFrames * 2 ^ 24) \ 2 ^ 16) + 1  'added 1 to get range of 1 to ntf
                         IdleTime = ParWord(7) - (TotalNoFrames * 2 ^ 24) - ((ActFrameNo - 1) * 2 ^ 16)
                         '*********** 2. Parameter words from ActFrame *************
                         PresetActFrame = ParWord(8)
@@ -637,7 +637,7 @@ Partial Module Basic_Routines
                         ' ParWord(14) holds the target value in its high 16 bits and the actual
                         ' value in its low 16 bits. For example, &H00C800BE gives target 200 and
                         ' actual 190.
-                        HVC_TargetVal(0) = ParWord(14) / &H10000
+                        HVC_TargetVal(0) = ParWord(14) \ &H10000
                         HVC_ActualVal(0) = ParWord(14) - (HVC_TargetVal(0) * 2 ^ 16)
                         LiveEndTime(0) = ParWord(15)
                         ' Only the low 6 bits are the state, and they decide the request on the
@@ -713,8 +713,8 @@ Partial Module Basic_Routines
                             data(ChanNo) = data_single(ChanNo)
                         Next ChanNo
                         child_property(2).max_y = maxy
-                        TotalNoFrames = ParWord(7) / 2 ^ 24
-                        ActFrameNo = CInt((ParWord(7) - TotalNoFrames * 2 ^ 24) / 2 ^ 16) + 1  'added 1 to get range of 1 to ntf
+                        TotalNoFrames = ParWord(7) \ 2 ^ 24
+                        ActFrameNo = CInt((ParWord(7) - TotalNoFrames * 2 ^ 24) \ 2 ^ 16) + 1  'added 1 to get range of 1 to ntf
                         IdleTime = ParWord(7) - (TotalNoFrames * 2 ^ 24) - ((ActFrameNo - 1) * 2 ^ 16)
                         '*********** 2. Parameter words from ActFrame *************
                         PresetActFrame = ParWord(8)
@@ -723,7 +723,7 @@ Partial Module Basic_Routines
                         POS_Rate(0) = ParWord(11)
                         DET_Rate(0) = ParWord(12)
                         RealTime(0) = ParWord(13)
-                        HVC_TargetVal(0) = ParWord(14) / &H10000
+                        HVC_TargetVal(0) = ParWord(14) \ &H10000
                         HVC_ActualVal(0) = ParWord(14) - (HVC_TargetVal(0) * 2 ^ 16)
                         LiveEndTime(0) = ParWord(15)
                         daq_status = (ParWord(16) And &H3F)
@@ -792,8 +792,8 @@ Partial Module Basic_Routines
                             data(ChanNo) = data_single(ChanNo)
                         Next ChanNo
                         child_property(Detector.Energy_CH2).max_y = maxy
-                        TotalNoFrames = ParWord(7) / 2 ^ 24
-                        ActFrameNo = CInt((ParWord(7) - TotalNoFrames * 2 ^ 24) / 2 ^ 16) + 1  'added 1 to get range of 1 to ntf
+                        TotalNoFrames = ParWord(7) \ 2 ^ 24
+                        ActFrameNo = CInt((ParWord(7) - TotalNoFrames * 2 ^ 24) \ 2 ^ 16) + 1  'added 1 to get range of 1 to ntf
                         IdleTime = ParWord(7) - (TotalNoFrames * 2 ^ 24) - ((ActFrameNo - 1) * 2 ^ 16)
                         '*********** 2. Parameter words from ActFrame *************
                         PresetActFrame = ParWord(8)
@@ -802,7 +802,7 @@ Partial Module Basic_Routines
                         POS_Rate(1) = ParWord(11)
                         DET_Rate(1) = ParWord(12)
                         RealTime(1) = ParWord(13)
-                        HVC_TargetVal(1) = ParWord(14) / &H10000
+                        HVC_TargetVal(1) = ParWord(14) \ &H10000
                         HVC_ActualVal(1) = ParWord(14) - (HVC_TargetVal(1) * 2 ^ 16)
                         LiveEndTime(1) = ParWord(15)
                         daq_status = (ParWord(16) And &H3F)

@@ -60,8 +60,8 @@ Partial Friend Module Basic_Routines
             ' lByte(7) packs three fields: the top byte is total frames, the next byte is the
             ' current frame minus one, and the low 16 bits are idle time. For &H03020010 this
             ' gives 3 frames, frame 3, idle 16.
-            TotalNoFrames = lByte(7) / (2 ^ 24)
-            ActFrameNo = CInt((lByte(7) - TotalNoFrames * (2 ^ 24)) / (2 ^ 16)) + 1
+            TotalNoFrames = lByte(7) \ (2 ^ 24)
+            ActFrameNo = CInt((lByte(7) - TotalNoFrames * (2 ^ 24)) \ (2 ^ 16)) + 1
 
             IdleTime = lByte(7) - TotalNoFrames * (2 ^ 24) - (ActFrameNo - 1) * (2 ^ 16)
 
@@ -74,7 +74,7 @@ Partial Friend Module Basic_Routines
             RealTime(1) = lByte(13)
             ' The upper 16 bits of lByte(14) hold the target value and the lower 16 bits hold the
             ' actual value.
-            HVC_TargetVal(1) = lByte(14) / (2 ^ 16)
+            HVC_TargetVal(1) = lByte(14) \ (2 ^ 16)
             HVC_ActualVal(1) = lByte(14) - HVC_TargetVal(1) * (2 ^ 16)
             LiveEndTime(1) = lByte(15)
             ' Only the low six bits carry the status. This value selects the command string on the
@@ -258,6 +258,7 @@ Partial Friend Module Basic_Routines
     If rate_val > 200000 Then
       tmp1 = MdiMain.ProgressBar_RM1.Maximum
       MdiMain.ProgressBar_RM1.ForeColor = Color.Red
+      MdiMain.ProgressBar_RM2.ForeColor = Color.Red
     ElseIf rate_val > 110 Then
       ' The scale is logarithmic, with 200000 at full deflection; rates of 110 or below show an
       ' empty bar. With Maximum 100, a rate of 10000 gives about 76. Both bars use
@@ -445,7 +446,8 @@ Partial Friend Module Basic_Routines
     Dim max_x As Int32
     Dim log_bool As Boolean
     Dim dat_typ As Byte
-    Dim hDC As Int32 = graphs(windx).PB_Plot.CreateGraphics.GetHdc.ToInt32
+    Dim gr As Graphics = graphs(windx).PB_Plot.CreateGraphics
+    Dim hDC As Int32 = gr.GetHdc.ToInt32
     Dim clr_data As Int32()
     Dim mrk_pos_1 As Int32 = 0
     Dim mrk_pos_2 As Int32 = 0
@@ -744,6 +746,8 @@ Partial Friend Module Basic_Routines
 
     ' This undoes the SaveDC made in WinRescale.
     RestoreDC(hDC, -1)
+    gr.ReleaseHdc()
+    gr.Dispose()
 
   End Sub
 

@@ -47,6 +47,7 @@ Partial Module Basic_Routines
         Dim scrnY() As Integer
         Dim mX_pos, mY_pos, afterY As Integer
         Dim graph_hdc As Integer
+        Dim gr As Graphics
         Dim pout As Integer
         Dim tdata As Integer
         Dim low_rng As Integer
@@ -68,7 +69,8 @@ Partial Module Basic_Routines
         scrnmax = child_property(windx).max_chan
         Logflg = child_property(windx).Log_Flg
         windxtyp = child_property(windx).data_typ
-        graph_hdc = graphs(windx).PB_Plot.CreateGraphics.GetHdc.ToInt32
+        gr = graphs(windx).PB_Plot.CreateGraphics
+        graph_hdc = gr.GetHdc.ToInt32
 
         Try
             If mrk_windx = windx Then
@@ -422,6 +424,8 @@ Partial Module Basic_Routines
         End Try
         ' This runs after the Try block, whether or not the drawing threw.
         Call RestoreDC(graph_hdc, -1)
+        gr.ReleaseHdc()
+        gr.Dispose()
 
     End Sub
 
@@ -594,6 +598,7 @@ Partial Module Basic_Routines
         Dim scrnY() As Integer
         Dim mX_pos, mY_pos, afterY As Integer
         Dim graph_hdc As Integer
+        Dim gr As Graphics
         Dim pout As Integer
         Dim tdata As Integer
         Dim low_rng As Integer
@@ -618,7 +623,8 @@ Partial Module Basic_Routines
         scrnmax = child_property(windx).max_chan
         Logflg = child_property(windx).Log_Flg
         windxtyp = child_property(windx).data_typ
-        graph_hdc = graphs(windx).PB_Plot.CreateGraphics.GetHdc.ToInt32
+        gr = graphs(windx).PB_Plot.CreateGraphics
+        graph_hdc = gr.GetHdc.ToInt32
 
         bg_color = RGB(back(0), back(1), back(2))
         fr_color = RGB(255, 0, 0)
@@ -707,7 +713,7 @@ Partial Module Basic_Routines
                 End If
 
                 If scrnmin > lesser_rng Then
-                    col_cnt = scrnmin
+                    col_cnt = scrnmin - 1
                 Else
                     col_cnt = lesser_rng
                 End If
@@ -881,6 +887,8 @@ Partial Module Basic_Routines
             Beep()
         End Try
         Call RestoreDC(graph_hdc, -1)
+        gr.ReleaseHdc()
+        gr.Dispose()
     End Sub
 
     ''' <summary>

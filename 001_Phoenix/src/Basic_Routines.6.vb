@@ -27,7 +27,7 @@ Partial Module Basic_Routines
                 length = 4 + (last_frame - first_frame + 1) * 4
                 'Info_header
                 For i = first_frame To last_frame
-                    comment_str = comment_str & Hex(multi_par(i, 1) * fsecs).PadLeft(8, "0"c)
+                    comment_str = comment_str & Hex(multi_par(i - 1, 1) * fsecs).PadLeft(8, "0"c)
                 Next
             Case 3
                 length = 4
@@ -36,7 +36,7 @@ Partial Module Basic_Routines
                 length = 4 + (last_frame - first_frame + 1) * 6
                 'Info_header
                 For i = 0 To (last_frame - first_frame)
-                    comment_str = comment_str & Hex(multi_par(i, 1) * fsecs).PadLeft(8, "0"c) & Hex(multi_par(i, 0)).PadLeft(4, "0"c)
+                    comment_str = comment_str & Hex(multi_par(first_frame - 1 + i, 1) * fsecs).PadLeft(8, "0"c) & Hex(multi_par(first_frame - 1 + i, 0)).PadLeft(4, "0"c)
                 Next
         End Select
         ' Number of 64-byte transfers. Example: length 4 gives 1, and length 64 (10 frames in the

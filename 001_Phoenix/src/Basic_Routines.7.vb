@@ -283,6 +283,8 @@ Partial Module Basic_Routines
         Next j
 
         Graph.Dispose()
+        x_txt_font.Dispose()
+        draw_pen.Dispose()
     End Sub
 
     Private Sub EgyBars_Clear(ByVal idx As Byte)
@@ -292,10 +294,12 @@ Partial Module Basic_Routines
         Dim start_chan As Integer
         Dim end_chan As Integer
         Dim gh As Integer
+        Dim gr As Graphics
 
         start_chan = child_property(idx).min_chan
         end_chan = child_property(idx).max_chan
-        gh = graphs(idx).PB_Plot.CreateGraphics.GetHdc.ToInt32()
+        gr = graphs(idx).PB_Plot.CreateGraphics
+        gh = gr.GetHdc.ToInt32()
         WinRescale(gh, idx, start_chan, end_chan)
         pn = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
         pnOld = SelectObject(gh, pn)
@@ -312,6 +316,8 @@ Partial Module Basic_Routines
         ' With -1 this pops the most recent SaveDC state on this DC. Without a matching save there
         ' is nothing to restore.
         RestoreDC(gh, -1)  ' !!
+        gr.ReleaseHdc()
+        gr.Dispose()
     End Sub
 
     Public Sub Set_DAQ_Para()

@@ -113,7 +113,8 @@ Partial Module Basic_Routines
             If temp_str.Length = temp_byte Then
                 temp_byte = Convert.ToByte(temp_str, 16)
             End If
-            If temp_byte > 0 Then
+            ' A reply of another length keeps the expected length 2 in temp_byte.
+            If temp_str.Length = 2 And temp_byte > 0 Then
                 deadtime = temp_byte
             Else
                 MsgBox("Invalid Hardware Parameter" & vbCrLf & _
@@ -143,7 +144,7 @@ Partial Module Basic_Routines
                     max_hv = temp_byte * 100
                     ' Volts per PWM step. Example: a reply starting F000 gives 0FFFh = 4095 steps,
                     ' and 28h gives 4000 V, so about 0.977 V per step.
-                    max_pwm = max_hv / temp_int
+                    If temp_int <> 0 Then max_pwm = max_hv / temp_int
                 Else
                     MsgBox("Invalid Hardware Parameter" & vbCrLf & _
                                      "HV-Module max. value" & vbCrLf & _
@@ -355,10 +356,10 @@ Partial Module Basic_Routines
                     temp_byte = Convert.ToByte(Mid$(GET_MULTI_STAT, 13, 2), 16) * 2
                     If temp_str.Length = temp_byte Then
                         temp_int = Convert.ToInt16(temp_str, 16)
+                        ' Example: 0310h gives first_frame 3 and last_frame 16.
+                        first_frame = ((temp_int And &HFF00) / 256)
+                        last_frame = temp_int And &HFF
                     End If
-                    ' Example: 0310h gives first_frame 3 and last_frame 16.
-                    first_frame = ((temp_int And &HFF00) / 256)
-                    last_frame = temp_int And &HFF
                 Case Else
                     MULTI_DAQ = False
             End Select

@@ -361,8 +361,8 @@ Partial Module Basic_Routines
                     My.Forms.MdiMain.lbl_HVC_Det2.Text = "Det.2 HVC-Set-Point=" & HVC_TargetVal(det) & " / HVC-Actual point=" & HVC_ActualVal(det)
                 End If
             Else
-                My.Forms.MdiMain.lbl_HVC_Det1.Text = "HVC of Det.1 not started, yet"
-                My.Forms.MdiMain.lbl_HVC_Det2.Text = "HVC of Det.2 not started, yet"
+                If idx < 3 Then My.Forms.MdiMain.lbl_HVC_Det1.Text = "HVC of Det.1 not started, yet"
+                If idx > 2 Then My.Forms.MdiMain.lbl_HVC_Det2.Text = "HVC of Det.2 not started, yet"
             End If
         Else
             My.Forms.MdiMain.lbl_HVC_Det1.Text = "HVC of Det.1 inactive"
@@ -512,7 +512,8 @@ Partial Module Basic_Routines
                     End If
                     status_str = " Multiple DAQs: no. " & ActFrameNo & " of " & TotalNoFrames & " ... waiting for Input-Trigger to stop"
                 Case 9
-                    status_str = " Multiple DAQs: no. " & ActFrameNo & " of " & TotalNoFrames & " active for " & Format(PresetActFrame / 100, "#,###,##0")
+                    ' As in status 5, only the time modes divide PresetActFrame by 100.
+                    status_str = " Multiple DAQs: no. " & ActFrameNo & " of " & TotalNoFrames & " active for " & Format(PresetActFrame / If(StopMode < E_CTS, 100, 1), "#,###,##0")
                     Select Case StopMode
                         Case REAL
                             status_str += "s Real-Time"

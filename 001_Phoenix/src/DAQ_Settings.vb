@@ -76,7 +76,7 @@ Public Class DAQ_Settings
         Dim maxcnt As Long
         Dim maxtime As Long = 65535
 
-        If Me.multi_protocol = String.Empty And Me.ChkBox_InpTrg1.CheckState = CheckState.Unchecked Then
+        If (Me.multi_protocol = String.Empty Or Me.multi_protocol = "not specified") And Me.ChkBox_InpTrg1.CheckState = CheckState.Unchecked Then
             MsgBox("Protocol, resp. input trigger missing!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
 
             Return False
@@ -119,19 +119,19 @@ Public Class DAQ_Settings
         ' start and stop by trigger, nothing is checked.
         If (TrigMode And 3) = 0 Then
 
-            ' i counts from 0 at the first selected measurement. Column 1 of multi_par is the
-            ' preset and column 0 is the idle time.
-            For i = 0 To CByte(last_frame - first_frame)
+            ' Measurement i + 1 is row i of multi_par. Column 1 of multi_par is the preset and
+            ' column 0 is the idle time.
+            For i = first_frame - 1 To last_frame - 1
 
                 If multi_par(i, 1) < 1 Or multi_par(i, 1) > maxcnt Then
                     MsgBox("Protocol values wrong." & vbNewLine & _
-                         "Preset-Value of measurement no. " & CStr(i) & " out of range!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
+                         "Preset-Value of measurement no. " & CStr(i + 1) & " out of range!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
                     Return False
                 End If
 
                 If multi_par(i, 0) < 1 Or multi_par(i, 0) > maxtime Then
                     MsgBox("Protocol values wrong." & vbNewLine & _
-                         "Idle-Time of measurement no. " & CStr(i) & " out of range!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
+                         "Idle-Time of measurement no. " & CStr(i + 1) & " out of range!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
                     Return False
                 End If
 
@@ -139,11 +139,11 @@ Public Class DAQ_Settings
 
         ElseIf (TrigMode And 3) = 1 Then
 
-            For i = 0 To CByte(last_frame - first_frame)
+            For i = first_frame - 1 To last_frame - 1
 
                 If multi_par(i, 1) < 1 Or multi_par(i, 1) > maxcnt Then
                     MsgBox("Protocol values wrong." & vbNewLine & _
-                         "Preset-Value of measurement no. " & CStr(i) & " out of range!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
+                         "Preset-Value of measurement no. " & CStr(i + 1) & " out of range!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
                     Return False
                 End If
 
@@ -217,8 +217,8 @@ Public Class DAQ_Settings
         txt_Multi1.Text = CInt(1).ToString
         ' Number of measurements that fit: KB * 1024 / (bins * 4) = KB * 256 / bins. For example,
         ' 320 KB with 1024 energy bins gives 80. Int truncates, so the last partial measurement is
-        ' dropped.
-        txt_Multi2.Text = Int(multi_mem / eff_bin * 256).ToString
+        ' dropped, and at most MAX_FRAMES measurements are offered.
+        txt_Multi2.Text = Math.Min(Int(multi_mem / eff_bin * 256), MAX_FRAMES).ToString
     End Sub
 
     Private Sub Daq_Set_Msg1()
@@ -895,6 +895,12 @@ Public Class DAQ_Settings
 
     Private Sub Button_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Ok.Click
 
+        ' A preset that is not a number keeps the dialog open.
+        If Not IsNumeric(txt_preset.Text) Then
+            MsgBox("Pre-Set Value not defined!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
+            Me.DialogResult = Windows.Forms.DialogResult.None
+            Exit Sub
+        End If
         ' Accept_Param runs first because Check_Multi reads the StopMode, TrigMode and save_typ it
         ' sets.
         Accept_Param()
@@ -1002,11 +1008,11 @@ Public Class DAQ_Settings
                 End If
                 ' The preset times (repeat_no + 1) must stay within the ceiling. For example,
                 ' repeat_no 1 with 9,000,000 gives 18,000,000, so the value is reset to
-                ' 17,280,000.
+                ' 8,640,000.
                 If cnt_tmp * (repeat_no + 1) > CUInt(17280000) Then
                     Beep()
-                    Me.txt_preset.Text = Convert.ToString(CUInt(17280000))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(17280000), " ##,###,###,##0")
+                    Me.txt_preset.Text = Convert.ToString(CUInt(17280000 \ (repeat_no + 1)))
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(17280000 \ (repeat_no + 1)), " ##,###,###,##0")
                 End If
 
             ElseIf cmb_stop_cond.SelectedIndex = 2 Then
@@ -1027,8 +1033,8 @@ Public Class DAQ_Settings
                 End If
                 If cnt_tmp * (repeat_no + 1) > CDbl(4294967295) Then
                     Beep()
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295), " ##,###,###,##0")
+                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295 \ (repeat_no + 1)))
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295 \ (repeat_no + 1)), " ##,###,###,##0")
                 End If
             ElseIf cmb_stop_cond.SelectedIndex = 3 Then
                 tex_length = Me.txt_preset.Text.Length
@@ -1046,8 +1052,8 @@ Public Class DAQ_Settings
                 End If
                 If (cnt_tmp * (repeat_no + 1)) > CDbl(4294967295) Then
                     Beep()
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295), " ##,###,###,##0")
+                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295 \ (repeat_no + 1)))
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295 \ (repeat_no + 1)), " ##,###,###,##0")
                 End If
 
             End If

@@ -149,7 +149,8 @@ Public Class File_Select
 
                     Dim my_file As New System.IO.StreamReader(FileName)
                     If fsel_mode = OPEN_CLC Then
-                        For y_ctr = 1 To 32
+                        For x_ctr = 1 To 32
+                            my_file.ReadLine()
                         Next
                     End If
 
@@ -746,16 +747,18 @@ Public Class File_Select
                         ' Same bitwise Or as above, so a data line should use only one kind of
                         ' separator.
                         pos = InStr(rd_data, ",") Or InStr(rd_data, ";") Or InStr(rd_data, ":")
-                        tmp_data(ctr_row - 3, 0) = CLng(Strings.Left(rd_data, pos))
+                        tmp_data(ctr_row - 3, 0) = CLng(Strings.Left(rd_data, pos - 1))
                         ' A zero in either column ends the protocol at once. multi_par is left as
                         ' it was and last_frame stays 0.
                         If tmp_data(ctr_row - 3, 0) = 0 Then
+                            my_file.Close()
                             Exit Sub
                         Else
                             tmp_data(ctr_row - 3, 1) = CLng(Strings.Right(rd_data, rd_data.Length - pos))
                         End If
 
                         If tmp_data(ctr_row - 3, 1) = 0 Then
+                            my_file.Close()
                             Exit Sub
                         End If
                     End If
@@ -821,13 +824,14 @@ Public Class File_Select
                 If Not (file_handle = vbNo) Then
 
                     Dim fs As System.IO.FileStream
-                    fs = New System.IO.FileStream(tmp_str, IO.FileMode.CreateNew, IO.FileAccess.Write)
+                    fs = New System.IO.FileStream(tmp_str, IO.FileMode.Create, IO.FileAccess.Write)
 
                     For ctr = 1 To 32
                     Next
 
                     For ctr = data_min To data_max
                     Next
+                    fs.Close()
                 End If
             Else
                 tmp_str = SelectedPath + "\" + SelectedFile + ".acd"
@@ -967,10 +971,11 @@ Public Class File_Select
         Dim channel_ctr As Integer = 0, max_cts As Integer = 0, tmp_count As Long = 0
         Dim dat_data(8192) As Integer, tmp_data(8192) As Integer
         Dim data_typ As Byte, new_win As Byte
+        Dim my_file As System.IO.StreamReader = Nothing
 
         SelectedFile = FileName
         Try
-            Dim my_file As New System.IO.StreamReader(FileName)
+            my_file = New System.IO.StreamReader(FileName)
             msg_str = my_file.ReadLine()
             ' The first line must parse as a number; otherwise CInt throws and the catch reports
             ' it.
@@ -1248,6 +1253,7 @@ Public Class File_Select
                 End If
             End If
         Catch ex As Exception
+            If my_file IsNot Nothing Then my_file.Close()
             MsgBox(ex.Message, 48, " Load DAQ-File")
             ' Keeps the form open after Ok so another file can be chosen.
             FILE_ERR_FLG = True

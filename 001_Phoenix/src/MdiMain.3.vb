@@ -138,20 +138,21 @@ Partial Public Class MdiMain
                             filecontent = filecontent & my_data(percent + o)
                         Next
                         res = USB_Ctrl_Trans(send_msg, filecontent)
+                        If res <> USBMsg_Ok Then Exit For
                         percent += 64
                         DLGFirmware.ProgressBar1.Value = (a / 1023) * 100
                     Next
                 End If
                 filecontent = ""
-                ' The tail starts at percent + 1 only because the inner For loop leaves o at 65.
-                ' The tail runs through my_index, so the last byte is included.
-                For mm = percent + o - 64 To my_index
+                ' The tail starts at percent + 1, the first byte not yet sent, and runs through
+                ' my_index, so the last byte is included.
+                For mm = percent + 1 To my_index
                     filecontent = filecontent & my_data(mm)
                 Next
                 ' The last two hex digits of the command carry the payload byte count: "40" for
                 ' the full 64-byte packets, and the actual count for the tail.
                 send_msg = "4004B04F01FE" & Hex(filecontent.Length / 2).PadLeft(2, "0")
-                res = USB_Ctrl_Trans(send_msg, filecontent)
+                If res = USBMsg_Ok Then res = USB_Ctrl_Trans(send_msg, filecontent)
 
                 Delay(500)
                 DLGFirmware.Close()
@@ -165,14 +166,18 @@ Partial Public Class MdiMain
                     ToolStrip.Enabled = False
                 Else
                     TSS_lbl_info.Text = "Could not finish Firmware-Update!"
+                    Timer_Refresh.Enabled = DEV_FLG
                 End If
             Else
                 DLGFirmware.Close()
                 TSS_lbl_info.Text = "Could not finish Firmware-Update!"
+                Timer_Refresh.Enabled = DEV_FLG
             End If
         Catch ex As Exception
+            FW_Data.Close()
             DLGFirmware.Close()
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, " FW-Update Error")
+            Timer_Refresh.Enabled = DEV_FLG
         End Try
     End Sub
     Private Sub PowerModeChanged(ByVal sender As Object, ByVal e As Microsoft.Win32.PowerModeChangedEventArgs)

@@ -293,12 +293,11 @@ Partial Public Class MdiMain
     ByVal sender As System.Object, _
     ByVal e As System.EventArgs _
     ) Handles Timer_Clock.Tick
-        Dim temp_wind As Byte
+        Dim temp_wind As Byte = &HFF
 
         Try
-            ' If no child is active, this throws and the empty Catch skips the whole tick,
-            ' including the date and time labels.
-            temp_wind = ActiveMdiChild.Tag
+            ' With no child active, temp_wind stays &HFF, which is no marker window.
+            If ActiveMdiChild IsNot Nothing Then temp_wind = ActiveMdiChild.Tag
             TSS_lbl_date.Text = Now.ToShortDateString()
             TSS_lbl_time.Text = Now.ToLongTimeString()
             If Not DEV_FLG Then
@@ -437,7 +436,7 @@ Partial Public Class MdiMain
             Else
                 MsgBox("Do not save same data type again!" + vbNewLine + _
                 "Click on the corresponding Data-Window for activation.", _
-                MsgBoxStyle.Information Or MsgBoxStyle.YesNo Or MsgBoxStyle.AbortRetryIgnore, " Warning Save")
+                MsgBoxStyle.Information, " Warning Save")
             End If
         End If
         TSB_Save.Checked = False

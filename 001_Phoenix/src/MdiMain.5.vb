@@ -686,7 +686,7 @@ Partial Public Class MdiMain
             ' ----- temporarily set timer to off -----
             Timer_Refresh.Enabled = False
 
-            ' Nothing below runs if Check4Save returns False.
+            ' If Check4Save returns False, only the timer is switched on again.
             If Check4Save("Reset Phoenix Board") Then
                 Cursor = Cursors.WaitCursor
                 daq_status = 0                          'UpDate the daq-status to global status
@@ -710,6 +710,8 @@ Partial Public Class MdiMain
                     Threading.Thread.Sleep(1000)
                 End If
                 Cursor = Cursors.Default
+            Else
+                Timer_Refresh.Enabled = DEV_FLG
             End If
         End If
     End Sub

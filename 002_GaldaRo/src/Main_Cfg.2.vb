@@ -235,9 +235,8 @@ Partial Public Class Main_Cfg
                 End If
 
                 retval = String.Empty
-                ' When the page loop has run, dt_cnt is left at 65, so this range starts at pg_idx
-                ' + 1, the first byte not yet sent.
-                For dt_cnt = pg_idx + dt_cnt - 64 To byt_cnt
+                ' This range starts at pg_idx + 1, the first byte not yet sent.
+                For dt_cnt = pg_idx + 1 To byt_cnt
                     retval = retval & FW_data(dt_cnt)
                 Next dt_cnt
                 ' The length byte is the real remainder in hex. For example, 20 remaining bytes
@@ -263,6 +262,7 @@ Partial Public Class Main_Cfg
 
 
         Catch ex As Exception
+            sr.Close()
             DLGFirmware.Close()
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, " FW-Update Error")
 

@@ -75,12 +75,11 @@ Partial Public Class Main_Cfg
         Dim iBytes As Integer
 
         strBuf = Space(iChars)
-        iBytes = GetPrivateProfileString("Windows", strSECTION, strKey, strBuf, iChars, strIniFile)
+        iBytes = GetPrivateProfileString(strSECTION, strKey, "", strBuf, iChars, strIniFile)
 
-        ' The result is the whole 255-character buffer, not cut at iBytes; when no characters are
-        ' read it returns Nothing.
+        ' The result is the buffer cut at iBytes; when no characters are read it returns Nothing.
         If iBytes > 0 Then
-            ReadCfgFile = strBuf
+            ReadCfgFile = Strings.Left(strBuf, iBytes)
         Else
             ReadCfgFile = Nothing
         End If
@@ -306,13 +305,12 @@ Partial Public Class Main_Cfg
             echoback = USB_Ctrl_Trans("C003708F01FE01", String.Empty)
             RecLength = CByte(Convert.ToByte(Mid("C003708F01FE01", 13, 2), 16) * 2)
             If echoback.Length = RecLength Then
-                ' dead_time is reused here; if this reply has the wrong length, the check below
-                ' sees the value left by the rate-meter read.
+                ' dead_time is reused here; a reply of the wrong length gives the message below.
                 dead_time = Convert.ToByte(echoback, 16)
             End If
-            If dead_time = 0 Then
+            If echoback.Length = RecLength And dead_time = 0 Then
                 HVC_FLG = False
-            ElseIf dead_time = 1 Then
+            ElseIf echoback.Length = RecLength And dead_time = 1 Then
                 HVC_FLG = True
             Else
                 MsgBox("Invalid Hardware Parameter" & vbCrLf _
@@ -332,7 +330,7 @@ Partial Public Class Main_Cfg
                 Else
                     pwr_egy_bins = Convert.ToByte(Mid(echoback, 2, 1), 16)
                     pwr_pos_bins = Convert.ToByte(Mid(echoback, 1, 1), 16)
-                    Dim egy_range As Byte = CByte(2 ^ pwr_egy_bins)
+                    Dim egy_range As Integer = CInt(2 ^ pwr_egy_bins)
                 End If
                 ' Bins are 2^(16 - position power) and 2^(14 - energy power). Example: the
                 ' defaults 4 and 2 give 4096 position and 4096 energy bins; 0x75 gives 512 and
@@ -540,9 +538,8 @@ Partial Public Class Main_Cfg
         TSM_Show_Para.Enabled = CBool(DEV_FLG And Not DEV_ERR)
 
         TSM_Tools_ChgPWD.Enabled = PWD_FLG
-        ' This later assignment wins, so memory reset depends on PWD_FLG alone, not on device
-        ' state.
-        TSM_Tools_ResetMem.Enabled = PWD_FLG
+        ' Memory reset also needs the password.
+        TSM_Tools_ResetMem.Enabled = CBool(DEV_FLG And Not DEV_ERR) And PWD_FLG
         TSM_Test_ADC.Enabled = PWD_FLG
         TSM_Test_MEM.Enabled = PWD_FLG
         TSM_Test_PWM.Enabled = PWD_FLG

@@ -105,13 +105,18 @@ Public Class DaqJobsTests
                        StopTime = 0
                        Get_DAQ_Settings()
                        Assert.Equal(7UI, StopTime)
+                       ' An empty preset is refused with a message and the dialog stays open.
                        OnDialog(Of DAQ_Settings)(Sub(d)
+                                                     d.txt_preset.Text = ""
+                                                     d.Button_Ok.PerformClick()
+                                                     Assert.Equal(DialogResult.None, d.DialogResult)
                                                      d.txt_preset.Text = "9"
                                                      d.Button_Cancel.PerformClick()
                                                  End Sub)
                        main.TSB_Set_Measurement.PerformClick()
                        Get_DAQ_Settings()
                        Assert.Equal(7UI, StopTime)
+                       Assert.Contains(Ui.Boxes, Function(b) b.Contains("Pre-Set Value not defined!"))
                        Ui.Answer = DialogResult.OK
                    Finally
                        CloseIdle(main)
@@ -222,6 +227,12 @@ Public Class DaqJobsTests
         Ui.Run(Sub()
                    Dim main = PhoenixApp.Start(board:=True)
                    Try
+                       ' No to the save question: no reset, and the refresh timer runs again.
+                       daq_saved = False
+                       Ui.Answer = DialogResult.No
+                       main.TSM_Set_HWReset.PerformClick()
+                       Ui.Answer = DialogResult.OK
+                       Assert.True(main.Timer_Refresh.Enabled)
                        daq_saved = True
                        main.TSM_Set_HWReset.PerformClick()
                        Assert.True(Ui.Pump(3000, Function() main.TSS_lbl_USB.Text = " USB detached"), main.TSS_lbl_USB.Text)
@@ -266,6 +277,11 @@ Public Class DaqJobsTests
                        Assert.Equal("Firmware-Update successfully finished", main.TSS_lbl_info.Text)
                        Assert.True(Ui.Pump(5000, Function() DEV_FLG AndAlso main.TSS_lbl_USB.Text = " USB attached"), main.TSS_lbl_USB.Text)
                        Assert.Equal(newer, USB_Ctrl_Trans("C00331CE01FE02"))
+                       ' 100 bytes: the header packet and the tail, with no packet between them.
+                       Dim newest = newer.Substring(0, 1) & Hex(CInt("&H" & newer.Substring(1)) + 1).PadLeft(3, "0"c)
+                       FirmwareUpdate(main, HexFile(100, newest))
+                       Assert.Equal("Firmware-Update successfully finished", main.TSS_lbl_info.Text)
+                       Assert.True(Ui.Pump(5000, Function() DEV_FLG AndAlso USB_Ctrl_Trans("C00331CE01FE02") = newest))
                    Finally
                        CloseIdle(main)
                    End Try
@@ -286,6 +302,14 @@ Public Class DaqJobsTests
                        Ui.Pump(500)
                        Assert.True(DEV_FLG)
                        Assert.Equal(old, USB_Ctrl_Trans("C00331CE01FE02"))
+                       ' A malformed data line: the error is shown, the file is closed and the timer runs.
+                       Dim bad = IO.Path.Combine(IO.Path.GetTempPath(), "i4_fw_bad.h86")
+                       IO.File.WriteAllText(bad, ":10000000ZZ" & vbCrLf)
+                       GaldaRoApp.AnswerFile(main.OpenFileDialog, bad)
+                       main.TSM_Set_FWUpdate.PerformClick()
+                       Assert.Contains(Ui.Boxes, Function(b) b.StartsWith(" FW-Update Error"))
+                       Assert.True(main.Timer_Refresh.Enabled)
+                       IO.File.WriteAllText(bad, "")
                    Finally
                        CloseIdle(main)
                    End Try
@@ -316,7 +340,7 @@ Public Class DaqJobsTests
     Public Sub Protocol_file_gives_its_stop_mode_and_one_row_per_frame()
         Ui.Run(Sub()
                    Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "i4_protocol.mmp")
-                   IO.File.WriteAllLines(file, {"Protocol", "StopMode,2", "idle,preset", "5,10", "3,20", "7,30"})
+                   IO.File.WriteAllLines(file, {"Protocol", "StopMode,2", "idle,preset", "5,10", "3;20", "7:30"})
                    StopMode = 1 : last_frame = 0
                    Ui.Boxes.Clear()
                    Using fs As New File_Select()
@@ -391,6 +415,71 @@ Public Class DaqJobsTests
                        Assert.False(main.TSB_MultiStop.Visible)
                        Assert.True(main.TSM_Set_HV.Enabled And main.TSM_Acqu_RestartButton.Enabled)
                    Finally
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub A_series_from_measurement_2_checks_and_sends_the_rows_of_its_measurements()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+                   Dim check = GetType(DAQ_Settings).GetMethod("Check_Multi", flags)
+                   Try
+                       StopMode = 1 : TrigMode = 0 : save_typ = 0 : RAM_SIZE = 1
+                       Ui.Boxes.Clear()
+                       Using d As New DAQ_Settings()
+                           ' Rows 1 and 2 hold measurements 2 and 3 (idle s, preset s); row 0 is not used.
+                           ReDim multi_par(2, 1)
+                           multi_par(1, 0) = 5 : multi_par(1, 1) = 2 : multi_par(2, 0) = 7 : multi_par(2, 1) = 3
+                           GetType(DAQ_Settings).GetField("multi_protocol", flags).SetValue(d, "p.mmp")
+                           d.txt_Multi1.Text = "2" : d.txt_Multi2.Text = "3"
+                           Assert.True(CBool(check.Invoke(d, Nothing)), String.Join("|", Ui.Boxes))
+                           multi_par(2, 1) = 0
+                           Assert.False(CBool(check.Invoke(d, Nothing)))
+                           Assert.Contains(Ui.Boxes, Function(b) b.Contains("Preset-Value of measurement no. 3 out of range"))
+                           multi_par(2, 1) = 3
+                           ' One detector, start and stop by trigger, 512 energy bins: at most 255 measurements.
+                           EgyBins = 512 : MULTI_DAQ = False
+                           d.HSc_Det2.Value = 0
+                           d.ChkBox_InpTrg1.Checked = True
+                           d.ChkBox_MultiEgy.Checked = True
+                           Assert.Equal("255", d.txt_Multi2.Text)
+                       End Using
+                       EgyBins = 1024 : TrigMode = 0
+                       Init_Multi_DAQ()
+                       ' The board's frame 1 is measurement 2: preset 2 s in 10 ms, idle 5 s.
+                       Assert.Equal("000000C8", USB_Ctrl_Trans("C00355AA010104"))
+                       Assert.Equal("00000005", USB_Ctrl_Trans("C00354AB010104"))
+                       ' Frames started by the input trigger send presets alone, from measurement 2 on.
+                       USB_Ctrl_Trans("4004807F01FE01", "01") : TrigMode = 1
+                       Init_Multi_DAQ()
+                       Assert.Equal("000000C8", USB_Ctrl_Trans("C00355AA010104"))
+                       Assert.Equal("0000012C", USB_Ctrl_Trans("C00355AA010204"))
+                   Finally
+                       USB_Ctrl_Trans("4004807F01FE01", "00") : TrigMode = 0 : MULTI_DAQ = False : RAM_SIZE = 0 : EgyBins = 1024
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub A_long_idle_time_shows_with_its_own_frame_number()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       ' 40000 s idle: the low 16 bits of the frame word are 32768 or more.
+                       StopMode = 1 : TrigMode = 0 : save_typ = 1 : daq_saved = True
+                       ReDim multi_par(1, 1)
+                       multi_par(0, 0) = 40000 : multi_par(0, 1) = 1 : multi_par(1, 0) = 1 : multi_par(1, 1) = 1
+                       first_frame = 1 : last_frame = 2 : MULTI_DAQ = True
+                       DAQ_Restart()
+                       main.Timer_Refresh.Enabled = True
+                       Assert.True(Ui.Pump(2000, Function() main.TSS_lbl_info.Text.Contains("no. 1 of 2 idle for ")), main.TSS_lbl_info.Text)
+                       Assert.InRange(IdleTime, 39990, 40000)
+                   Finally
+                       MULTI_DAQ = False
                        CloseIdle(main)
                    End Try
                End Sub)

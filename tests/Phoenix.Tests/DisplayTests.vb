@@ -294,6 +294,34 @@ Public Class DisplayTests
     End Sub
 
     <Fact>
+    Public Sub Chord_distance_marker_is_two_pi_over_q()
+        Ui.Run(Sub()
+                   Dim main = Open(2)
+                   Try
+                       child_property(2).marker = Nothing
+                       main.TSM_Disp_Markers.Checked = False
+                       main.TSM_Disp_Markers.PerformClick()
+                       Dim dlg = Phoenix.My.MyProject.Forms.Marker_Cal
+                       InDialog(main, dlg, Sub()
+                                               dlg.CB_Unit.SelectedIndex = Marker_Text.chord_dist
+                                               dlg.NUD_Fact0.Value = 0.01D
+                                               dlg.CB_Align.SelectedIndex = 1
+                                               dlg.NUD_Offset1.Value = 500
+                                               dlg.NUD_Lambda.Value = 154060
+                                               dlg.Button_Ok.PerformClick()
+                                           End Sub)
+                       main.TSM_Set_CalibMarker.PerformClick()
+                       Dim chans = child_property(2).max_chan, q As Double
+                       ScatteringVector_Length(chans, det1_offset, CInt(x_fact(4)), child_property(2).marker(1), x_fact(0) / chans, x_fact(2) * chans / 1024, q)
+                       Assert.StartsWith(" &1:" & Format(2 * Math.PI / q, " ##0.00e-0 ") & "nm /", graphs(2).lbl_mark1.Text)
+                   Finally
+                       mark_mode = Marker_Text.channel : x_fact(0) = 0 : PSD_AlignMode = 0 : det1_offset = 0 : lambda = 0
+                       PhoenixApp.Close(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Window_menu_arranges_shows_and_hides()
         Ui.Run(Sub()
                    Dim main = Open(1)

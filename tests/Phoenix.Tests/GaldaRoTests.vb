@@ -162,6 +162,7 @@ Public Class GaldaRoTests
                    GaldaRoApp.AnswerFile(main.SaveFileDlg, path)
                    main.TSM_File_SaveConfig.PerformClick()
                    Assert.True(IO.File.Exists(path))
+                   Assert.Equal(CStr(dt), main.ReadCfgFile(path, "DEADTIME", "LIFE_CORRECTION"))
                    main.HSC_deadtime.Value = dt + 5
                    main.HSc_HVM_Max.Value = 50
                    main.RBut_Mem2.Checked = Not mem2
