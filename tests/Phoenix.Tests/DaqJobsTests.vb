@@ -152,6 +152,26 @@ Public Class DaqJobsTests
     End Sub
 
     <Fact>
+    Public Sub HVC_set_point_and_actual_value_above_32767_are_read_whole()
+        Ui.Run(Sub()
+                   Dim main = PhoenixApp.Start(board:=True)
+                   Try
+                       ' HVC start counts 40000, which the board reports as set point and actual value.
+                       USB_Ctrl_Trans("4004946B01FE04", "9C400501")
+                       USB_Ctrl_Trans("400230CF01FE00")
+                       StopMode = 1 : StopTime = 60 : TrigMode = 0 : daq_saved = True
+                       main.TSB_DAQStart.PerformClick()
+                       Assert.True(Ui.Pump(1500, Function() daq_status = 1))
+                       Transfer_EGY1(raw_data(1))
+                       Assert.Equal({40000, 40000}, {HVC_TargetVal(0), HVC_ActualVal(0)})
+                   Finally
+                       USB_Ctrl_Trans("4004946B01FE04", "05DC0501") : USB_Ctrl_Trans("400230CF02FD00")
+                       CloseIdle(main)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Discriminator_bars_move_by_keys_and_set_sends_them_to_the_board()
         Ui.Run(Sub()
                    Dim main = PhoenixApp.Start(board:=True)
