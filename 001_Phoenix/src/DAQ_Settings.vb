@@ -895,7 +895,7 @@ Public Class DAQ_Settings
 
     Private Sub Button_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Ok.Click
 
-        ' A preset that is not a number keeps the dialog open.
+        ' A preset that is not a number is refused, and no setting is taken from the dialog.
         If Not IsNumeric(txt_preset.Text) Then
             MsgBox("Pre-Set Value not defined!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
             Me.DialogResult = Windows.Forms.DialogResult.None
