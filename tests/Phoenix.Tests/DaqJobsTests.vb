@@ -105,7 +105,7 @@ Public Class DaqJobsTests
                        StopTime = 0
                        Get_DAQ_Settings()
                        Assert.Equal(7UI, StopTime)
-                       ' An empty preset is refused with a message and the dialog stays open.
+                       ' An empty preset is refused with a message, and the dialog's result is not OK.
                        OnDialog(Of DAQ_Settings)(Sub(d)
                                                      d.txt_preset.Text = ""
                                                      d.Button_Ok.PerformClick()

@@ -262,17 +262,20 @@ Public Class DisplayTests
                End Sub)
     End Sub
 
-    <Fact>
-    Public Sub Calibrated_markers_show_the_chosen_unit()
+    ''' <summary>
+    ''' Turns the markers of window idx on, calibrates them in unit (0.01 mm, PSD tilt, offset 500,
+    ''' 154060 fm) through the Calibrate Marker dialog, then runs check.
+    ''' </summary>
+    Private Shared Sub WithCalibratedMarkers(ByVal idx As Byte, ByVal unit As Marker_Text, ByVal check As Action)
         Ui.Run(Sub()
-                   Dim main = Open(1)
+                   Dim main = Open(idx)
                    Try
-                       child_property(1).marker = Nothing
+                       child_property(idx).marker = Nothing
                        main.TSM_Disp_Markers.Checked = False
                        main.TSM_Disp_Markers.PerformClick()
                        Dim dlg = Phoenix.My.MyProject.Forms.Marker_Cal
                        InDialog(main, dlg, Sub()
-                                               dlg.CB_Unit.SelectedIndex = Marker_Text.energy
+                                               dlg.CB_Unit.SelectedIndex = unit
                                                dlg.NUD_Fact0.Value = 0.01D
                                                dlg.CB_Align.SelectedIndex = 1
                                                dlg.NUD_Offset1.Value = 500
@@ -280,12 +283,7 @@ Public Class DisplayTests
                                                dlg.Button_Ok.PerformClick()
                                            End Sub)
                        main.TSM_Set_CalibMarker.PerformClick()
-                       Assert.Equal(CInt(Marker_Text.energy), mark_mode)
-                       Assert.Equal(0.01, x_fact(0))
-                       Assert.Equal(2, PSD_AlignMode)
-                       Assert.Equal(500, det1_offset)
-                       Assert.Equal(154060UI, lambda)
-                       Assert.StartsWith(" &1: 1.290keV /", graphs(1).lbl_mark1.Text)
+                       check()
                    Finally
                        mark_mode = Marker_Text.channel : x_fact(0) = 0 : PSD_AlignMode = 0 : det1_offset = 0 : lambda = 0
                        PhoenixApp.Close(main)
@@ -294,31 +292,26 @@ Public Class DisplayTests
     End Sub
 
     <Fact>
+    Public Sub Calibrated_markers_show_the_chosen_unit()
+        WithCalibratedMarkers(1, Marker_Text.energy,
+                              Sub()
+                                  Assert.Equal(CInt(Marker_Text.energy), mark_mode)
+                                  Assert.Equal(0.01, x_fact(0))
+                                  Assert.Equal(2, PSD_AlignMode)
+                                  Assert.Equal(500, det1_offset)
+                                  Assert.Equal(154060UI, lambda)
+                                  Assert.StartsWith(" &1: 1.290keV /", graphs(1).lbl_mark1.Text)
+                              End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Chord_distance_marker_is_two_pi_over_q()
-        Ui.Run(Sub()
-                   Dim main = Open(2)
-                   Try
-                       child_property(2).marker = Nothing
-                       main.TSM_Disp_Markers.Checked = False
-                       main.TSM_Disp_Markers.PerformClick()
-                       Dim dlg = Phoenix.My.MyProject.Forms.Marker_Cal
-                       InDialog(main, dlg, Sub()
-                                               dlg.CB_Unit.SelectedIndex = Marker_Text.chord_dist
-                                               dlg.NUD_Fact0.Value = 0.01D
-                                               dlg.CB_Align.SelectedIndex = 1
-                                               dlg.NUD_Offset1.Value = 500
-                                               dlg.NUD_Lambda.Value = 154060
-                                               dlg.Button_Ok.PerformClick()
-                                           End Sub)
-                       main.TSM_Set_CalibMarker.PerformClick()
-                       Dim chans = child_property(2).max_chan, q As Double
-                       ScatteringVector_Length(chans, det1_offset, CInt(x_fact(4)), child_property(2).marker(1), x_fact(0) / chans, x_fact(2) * chans / 1024, q)
-                       Assert.StartsWith(" &1:" & Format(2 * Math.PI / q, " ##0.00e-0 ") & "nm /", graphs(2).lbl_mark1.Text)
-                   Finally
-                       mark_mode = Marker_Text.channel : x_fact(0) = 0 : PSD_AlignMode = 0 : det1_offset = 0 : lambda = 0
-                       PhoenixApp.Close(main)
-                   End Try
-               End Sub)
+        WithCalibratedMarkers(2, Marker_Text.chord_dist,
+                              Sub()
+                                  Dim chans = child_property(2).max_chan, q As Double
+                                  ScatteringVector_Length(chans, det1_offset, CInt(x_fact(4)), child_property(2).marker(1), x_fact(0) / chans, x_fact(2) * chans / 1024, q)
+                                  Assert.StartsWith(" &1:" & Format(2 * Math.PI / q, " ##0.00e-0 ") & "nm /", graphs(2).lbl_mark1.Text)
+                              End Sub)
     End Sub
 
     <Fact>
