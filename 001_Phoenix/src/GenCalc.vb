@@ -1,5 +1,5 @@
 ''' <summary>
-''' Simple Math. Its menu item is disabled and nothing enables it; the form exists for the build.
+''' Simple Math. Its menu item is disabled and nothing enables it.
 ''' </summary>
 Public Class GenCalc
 

@@ -59,7 +59,7 @@ Module Math_Defs
 
     ''' <summary>
     ''' Derivative of the active window into window 0 (CALC_DIF): the central difference, a line
-    ''' through one point on each side. Its menu item is disabled; it exists for the build.
+    ''' through one point on each side. Its menu item is disabled.
     ''' </summary>
     Public Sub Diff_Calc()
         Dim views As Byte = MdiMain.ActiveMdiChild.Tag

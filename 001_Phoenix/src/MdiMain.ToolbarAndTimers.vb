@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Threading
-Imports usb_lib_dotnet
+Imports Jungo.usb_lib
 Partial Public Class MdiMain
     Inherits System.Windows.Forms.Form
 

@@ -13,14 +13,14 @@ Public Class Printing
     Dim win_idx As Byte
 
     ''' <summary>A4 at 100 dots per inch, the unit PrintDocument draws in.</summary>
-    Const PAGE_W As Integer = 827, PAGE_H As Integer = 1169, MARGIN As Integer = 80
+    Const PAGE_W As Integer = 827, PAGE_H As Integer = 1169, PAGE_MARGIN As Integer = 80
 
     Private Sub Printing_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         win_idx = CByte(MdiMain.ActiveMdiChild.Tag)
         Dim page As New Bitmap(PAGE_W, PAGE_H)
         Using g As Graphics = Graphics.FromImage(page)
             g.Clear(Color.White)
-            DrawPage(g, New Rectangle(MARGIN, MARGIN, PAGE_W - 2 * MARGIN, PAGE_H - 2 * MARGIN))
+            DrawPage(g, New Rectangle(PAGE_MARGIN, PAGE_MARGIN, PAGE_W - 2 * PAGE_MARGIN, PAGE_H - 2 * PAGE_MARGIN))
         End Using
         If PB_Page.Image IsNot Nothing Then PB_Page.Image.Dispose()
         PB_Page.Image = page

@@ -1,6 +1,5 @@
 ''' <summary>
-''' Tests > DDO Test, offered only for firmware type 5. The program's files say nothing of it but
-''' its name, so this is the plainest form: it opens and closes.
+''' Tests > DDO Test, offered only for firmware type 5. It opens and closes.
 ''' </summary>
 Public Class DDO_Test
 

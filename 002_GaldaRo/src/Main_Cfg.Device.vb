@@ -8,8 +8,6 @@ Partial Public Class Main_Cfg
 
     Const LICENSE_STRING = "YOUR_WINDRIVER_LICENSE_STRING"
 
-    ' The default Windows driver
-
     Public Sub New()
         InitializeComponent()
     End Sub

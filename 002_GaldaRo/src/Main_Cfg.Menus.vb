@@ -1,8 +1,6 @@
 Partial Public Class Main_Cfg
     Inherits System.Windows.Forms.Form
 
-    'Wird vom Windows Form-Designer benötigt.
-
     Private Sub Load_Config(ByVal cfg_file As String)
         Dim sval As Integer
         Dim sval1, sval2, sval3 As Byte
