@@ -11,7 +11,7 @@ Partial Friend Module Basic_Routines
     Dim ii, ui, ip As Int32
     Dim bIdx As Byte
     Dim sMsg As String = String.Empty
-    Dim dMux_PSD1, dMux_PSD2 As Double
+    Dim maxy, data_sum As Double
     Dim MaxChans As Int32 = child_property(4).max_chan
     Dim LngData(MaxChans) As UInt32
     Dim Cmd_Str As String
@@ -36,7 +36,7 @@ Partial Friend Module Basic_Routines
         If sMsg = USBMsg_Ok Then
 
           ip = (MaxChans) * 4
-          sMsg = USB_Data_Xfer(4, DataStart, 4, ip, ParByte, LngData, dMux_PSD1, dMux_PSD2)
+          sMsg = USB_Data_Xfer(4, DataStart, 4, ip, ParByte, LngData, maxy, data_sum)
 
           If sMsg = USBMsg_Ok Then 'Data transfer is ok
             ' Once the transfer succeeds, DAT_FLG is set back to the value it had on entry.
@@ -56,7 +56,7 @@ Partial Friend Module Basic_Routines
             For ii = 1 To MaxChans
               data(ii) = LngData(ii)
             Next ii
-            child_property(4).max_y = CInt(dMux_PSD1)
+            child_property(4).max_y = CInt(maxy)
             ' lByte(7) packs three fields: the top byte is total frames, the next byte is the
             ' current frame minus one, and the low 16 bits are idle time. For &H03020010 this
             ' gives 3 frames, frame 3, idle 16.

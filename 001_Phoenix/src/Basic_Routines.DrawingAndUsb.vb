@@ -446,7 +446,7 @@ Partial Module Basic_Routines
 
         Dim k As UInt32 = 0
         Dim bytes_read As UInt32
-        Dim retry As Integer       'byte index inside one bin
+        Dim byte_no As Integer       'byte index inside one bin
         Dim ByteCnt As Integer
         Dim TestCnt As Integer
         Dim MessVal As UInt32
@@ -486,12 +486,12 @@ Partial Module Basic_Routines
         For ByteCnt = StartByte To bytes_read - 1 Step BytesPerBin
             TestCnt += 1
             'Next lines accomplish conversion to the 32b word
-            For retry = 0 To BytesPerBin - 1
-                ' Bytes within a bin are little-endian: byte number retry is weighted by
-                ' 256^retry. For example, with BytesPerBin = 3, the bytes 10h, 02h, 00h give 16 +
+            For byte_no = 0 To BytesPerBin - 1
+                ' Bytes within a bin are little-endian: byte number byte_no is weighted by
+                ' 256^byte_no. For example, with BytesPerBin = 3, the bytes 10h, 02h, 00h give 16 +
                 ' 2*256 = 528.
-                MessVal = MessVal + datbuf(ByteCnt + retry) * 2 ^ (8 * retry)
-            Next retry
+                MessVal = MessVal + datbuf(ByteCnt + byte_no) * 2 ^ (8 * byte_no)
+            Next byte_no
             mydata(TestCnt) = MessVal
             DataSum += MessVal
             MessVal = 0
@@ -512,14 +512,14 @@ Partial Module Basic_Routines
 
         Dim i As Integer
         Dim k, j As Byte
-        Dim undone As Boolean
-        Dim buf_size As UInt32 = 0
+        Dim is_read As Boolean
+        Dim options As UInt32 = 0
         Dim msg_size As UInt32 = 0
         Dim data_buf() As Byte = Nothing
         Dim my_report As Byte() = New Byte(7) {}
         Dim timeout As UInt32 = 1500
         Dim tempbyte As Byte
-        Dim trans_buffer As UInt32
+        Dim bytes_done As UInt32
 
         i = 1
         USB_Ctrl_Trans = ""
@@ -539,17 +539,17 @@ Partial Module Basic_Routines
             If msg_size > 0 Then ReDim data_buf(msg_size - 1)
 
             ' Bit 3 of the first hex digit is bit 7 of my_report(0). When it is set, the transfer
-            ' reads from the device (undone = True). Otherwise in_data is sent.
+            ' reads from the device (is_read = True). Otherwise in_data is sent.
             Select Case (Convert.ToByte(Mid(CmdStrg, 1, 1), 16) And 8)
                 Case 0
-                    undone = False
+                    is_read = False
                 Case 8
-                    undone = True
+                    is_read = True
             End Select
 
             ' in_data needs two hex digits per data byte. For example, msg_size = 2 needs at least
             ' 4 characters.
-            If (undone = False) And (msg_size > 0) Then
+            If (is_read = False) And (msg_size > 0) Then
                 i = 0
                 For k = 0 To CByte(msg_size - 1)
                     data_buf(k) = Convert.ToByte(Mid(in_data, i + 1, 2), 16)
@@ -557,11 +557,11 @@ Partial Module Basic_Routines
                 Next k
             End If
 
-            trans_buffer = 0
-            CtrlPipe.UsbPipeTransfer(undone, buf_size, data_buf, CType(msg_size, UInt32), trans_buffer, my_report, timeout)
+            bytes_done = 0
+            CtrlPipe.UsbPipeTransfer(is_read, options, data_buf, CType(msg_size, UInt32), bytes_done, my_report, timeout)
 
             'Sample returns message back into output string
-            If undone Then              ' optional return strg interested only in CTRL-IN transfer
+            If is_read Then              ' optional return strg interested only in CTRL-IN transfer
                 ' Each returned byte becomes two upper-case hex digits, so bytes 0Ah and FFh give
                 ' "0AFF". With a zero length, msg_size - 1 is -1, which CByte rejects, so the
                 ' Catch returns USBMsg_CtrlErr.

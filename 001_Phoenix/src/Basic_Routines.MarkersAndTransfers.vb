@@ -100,11 +100,11 @@ Partial Module Basic_Routines
         Dim elem As Int32
         Dim angle As Double
         Dim Chan_num As Int32
-        Dim lkj As Byte
-        Dim lkj_pub As Int32
+        Dim data_windx As Byte
+        Dim samp_det_dist2 As Int32
 
         Dim vec_length As Double
-        Dim lkj_base As Int32
+        Dim samp_det_dist1 As Int32
 
         Dim pixelSizeDouble As Double
         Dim pixelSizeQuadr As Double
@@ -147,10 +147,10 @@ Partial Module Basic_Routines
             ' A Zoom_Idx below 17 makes the readout use that window's data and channel count.
             ' Otherwise the window's own data is used.
             If Zoomer_No < 17 Then
-                lkj = Zoomer_No
+                data_windx = Zoomer_No
                 chan_limit = child_property(Zoomer_No).max_chan
             Else
-                lkj = cnt
+                data_windx = cnt
                 chan_limit = child_property(cnt).max_chan
             End If
 
@@ -165,8 +165,8 @@ Partial Module Basic_Routines
             z_known_dist = x_fact(3) * chan_limit / 1024     'pos marker 1 y
 
             ' The Double calibration values are rounded to whole numbers here.
-            lkj_base = x_fact(4)
-            lkj_pub = x_fact(5)
+            samp_det_dist1 = x_fact(4)
+            samp_det_dist2 = x_fact(5)
 
             With child_property(cnt)
 
@@ -181,7 +181,7 @@ Partial Module Basic_Routines
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
                                 ' The displayed count is the stored value plus min_y, rounded to a
                                 ' whole number.
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 ' In FFT mode the channel is scaled by fft_x_fact, so the label
                                 ' shows a frequency-axis value instead of the channel.
                                 If child_property(cnt).calc_mode = 10 Then      'fft mode
@@ -203,16 +203,16 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 ' Only a data type of 2, or 4 in PSD_AlignMode 2, has a
                                 ' calibration for q. Any other type shows the plain channel.
                                 If detector_type = 2 Then             'single detector
-                                    ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det1_offset, samp_det_dist1, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
                                     tb = Format(vec_length, " #0.00e-0 ")
                                     mark_txt(elem) = mark_names(elem) & tb & "nm-1 /" & ch
 
                                 ElseIf detector_type = 4 And PSD_AlignMode = 2 Then
-                                    ScatteringVector_Length(chan_limit, det2_offset, lkj_pub, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det2_offset, samp_det_dist2, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
                                     tb = Format(vec_length, " ##0.000 ")
                                     mark_txt(elem) = mark_names(elem) & tb & "nm-1 /" & ch
 
@@ -233,14 +233,14 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 If detector_type = 2 Then             'single detector
-                                    ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det1_offset, samp_det_dist1, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
                                     tb = If(vec_length <> 0.0, Format(2 * PI / vec_length, " ##0.00e-0 ") & "nm", "n.a.")
                                     mark_txt(elem) = mark_names(elem) & tb & " /" & ch
 
                                 ElseIf detector_type = 4 And PSD_AlignMode = 2 Then
-                                    ScatteringVector_Length(chan_limit, det2_offset, lkj_pub, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det2_offset, samp_det_dist2, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
                                     tb = If(vec_length <> 0.0, Format(2 * PI / vec_length, " ##0.000 ") & "nm", "n.a.")
                                     mark_txt(elem) = mark_names(elem) & tb & " /" & ch
 
@@ -260,11 +260,11 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 If detector_type = 2 Then
                                     ' The single-detector path needs a nonzero pixel size before
                                     ' it can invert q.
-                                    If x_fact(0) <> 0 Then ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
+                                    If x_fact(0) <> 0 Then ScatteringVector_Length(chan_limit, det1_offset, samp_det_dist1, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
                                     If x_fact(0) <> 0 And vec_length <> 0.0 Then    'avoid division by zero
                                         vec_length = 1 / vec_length     'x=1/q
                                         ' Decimal places grow as the value shrinks: one at 100 or
@@ -283,7 +283,7 @@ Partial Module Basic_Routines
                                     End If
 
                                 ElseIf detector_type = 4 And PSD_AlignMode = 2 Then
-                                    ScatteringVector_Length(chan_limit, det2_offset, lkj_pub, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det2_offset, samp_det_dist2, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
                                     ' A q of 0 has no inverse, so the label shows "n.a." instead.
                                     If vec_length <> 0.0 Then
                                         vec_length = 1 / vec_length     'x=1/q
@@ -309,16 +309,16 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
 
                                 If detector_type = 2 Then
-                                    ScatteringVector_Length(chan_limit, det1_offset, lkj_base, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det1_offset, samp_det_dist1, Chan_num, pixelSizeDouble, y_known_dist, vec_length)
                                     tb = Format(vec_length, " #0.000")
                                     mark_txt(elem) = mark_names(elem) & tb & "° /" & ch
 
 
                                 ElseIf detector_type = 4 And PSD_AlignMode = 2 Then
-                                    ScatteringVector_Length(chan_limit, det2_offset, lkj_pub, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
+                                    ScatteringVector_Length(chan_limit, det2_offset, samp_det_dist2, Chan_num, pixelSizeQuadr, z_known_dist, vec_length)
                                     tb = Format(vec_length, " #0.00 ")
                                     mark_txt(elem) = mark_names(elem) & tb & "° /" & ch
                                 Else
@@ -337,7 +337,7 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
 
                                 ' Only data types 1 and 3 are energy spectra. The energy is
                                 ' channel times x_fact(0), so channel 500 with 0.01 gives 5.000
@@ -362,7 +362,7 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
 
                                 If detector_type = 1 Or detector_type = 3 Then
                                     tb = Format(Chan_num * x_fact(0), " 0.0000")
@@ -384,7 +384,7 @@ Partial Module Basic_Routines
                             Chan_num = .marker(elem)
 
                             If Chan_num >= Chan_min And Chan_num <= Chan_max Then
-                                ch = Format(CLng(raw_data(lkj)(Chan_num) + child_property(cnt).min_y), "0.#")
+                                ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 If detector_type = 2 Then
                                     ' Multiplying det1_offset by PI/180000 converts thousandths of
                                     ' a degree to radians. The Atan term is the channel's distance
@@ -574,7 +574,7 @@ Partial Module Basic_Routines
         Dim bytepos As Int32
         Dim framecount As Byte
         Dim daten_status As String = String.Empty
-        Dim maxchan As Double
+        Dim data_sum As Double
         Dim maxy As Double
         Dim Chan_lim As Int32 = child_property(1).max_chan       'maximum energy value
         Dim data_single(Chan_lim) As UInt32
@@ -599,7 +599,7 @@ Partial Module Basic_Routines
                     ' Each channel takes 4 bytes, so 1024 channels ask for 4096 bytes.
                     ChanNo = (Chan_lim * 4)   '4 data per channel (each 8 bits)
 
-                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, maxchan)
+                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, data_sum)
 
                     If daten_status = USBMsg_Ok Then
 
@@ -675,7 +675,7 @@ Partial Module Basic_Routines
         Dim bytepos As Int32
         Dim framecount As Byte
         Dim daten_status As String = String.Empty
-        Dim maxchan As Double
+        Dim data_sum As Double
         Dim maxy As Double
         Dim Chan_lim As Int32 = child_property(2).max_chan       'maximum energy value
         Dim data_single(Chan_lim) As UInt32
@@ -696,7 +696,7 @@ Partial Module Basic_Routines
 
                     ChanNo = (Chan_lim * 4)   '4 data per channel (each 8 bits)
 
-                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, maxchan)
+                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, data_sum)
 
                     If daten_status = USBMsg_Ok Then
 
@@ -754,7 +754,7 @@ Partial Module Basic_Routines
         Dim bytepos As Int32
         Dim framecount As Byte
         Dim daten_status As String = String.Empty
-        Dim maxchan As Double
+        Dim data_sum As Double
         Dim maxy As Double
         Dim Chan_lim As Int32 = child_property(Detector.Energy_CH2).max_chan       'maximum energy value
         Dim data_single(Chan_lim) As UInt32
@@ -775,7 +775,7 @@ Partial Module Basic_Routines
 
                     ChanNo = (Chan_lim * 4)   '4 data per channel (each 8 bits)
 
-                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, maxchan)
+                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, data_sum)
 
                     If daten_status = USBMsg_Ok Then
 

@@ -594,7 +594,7 @@ Public Class File_Select
     ''' </summary>
     Private Sub SaveMultiDaq()
         Dim tmp_str As String
-        Dim file_handle As Integer
+        Dim answer As Integer
         Dim ctr_row As Integer
         Dim pos As Integer
 
@@ -613,13 +613,13 @@ Public Class File_Select
 
         tmp_str = SelectedPath & "\" & SelectedFile & ".inf"
         If System.IO.File.Exists(tmp_str) Then
-            ' file_handle stays 0 when no file exists. That differs from vbNo (7), so the write
+            ' answer stays 0 when no file exists. That differs from vbNo (7), so the write
             ' proceeds.
-            file_handle = MsgBox("File '" + SelectedFile + ".inf" + "' already exists!" + vbCrLf + _
+            answer = MsgBox("File '" + SelectedFile + ".inf" + "' already exists!" + vbCrLf + _
                                  "Overwrite?", vbYesNo, Nothing)
         End If
 
-        If Not (file_handle = vbNo) Then
+        If Not (answer = vbNo) Then
             ' The .inf file holds only txt_Info; the user comment is not saved in this mode.
             System.IO.File.WriteAllText(tmp_str, txt_Info.Text)
             Me.Cursor = Cursors.WaitCursor
@@ -787,7 +787,7 @@ Public Class File_Select
     ''' Tag holds its index. The data go to .acd text, or to .bcd when bit 7 of fsel_mode is set.
     ''' </summary>
     Private Sub SaveCalcData()
-        Dim file_handle As Integer
+        Dim answer As Integer
         Dim tmp_byte As Byte = CByte(MdiMain.ActiveMdiChild.Tag)
         Dim data_typ As Byte = child_property(tmp_byte).data_typ
         Dim ctr As Integer
@@ -803,13 +803,13 @@ Public Class File_Select
 
         tmp_str = SelectedPath + "\" + SelectedFile + ".hdr"
         If System.IO.File.Exists(tmp_str) Then
-            file_handle = MsgBox("File '" + SelectedFile + ".hdr" + "' already exists!" + vbCrLf + _
+            answer = MsgBox("File '" + SelectedFile + ".hdr" + "' already exists!" + vbCrLf + _
                                  "Overwrite?", vbYesNo, Nothing)
         End If
 
         ' Only 0 or vbYes gets past here, so the data file below is written unless its own prompt
         ' is answered No.
-        If Not (file_handle = vbNo) Then
+        If Not (answer = vbNo) Then
             System.IO.File.WriteAllText(tmp_str, txt_Info.Text + vbCrLf + txt_Comment.Text)
             ' The form is disposed here, before the data file is written. Only fields and globals
             ' are used after this line, so no control may be touched from here on.
@@ -818,10 +818,10 @@ Public Class File_Select
             If (fsel_mode And &H80) = &H80 Then
                 tmp_str = SelectedPath + "\" + SelectedFile + ".bcd"
                 If System.IO.File.Exists(tmp_str) Then
-                    file_handle = MsgBox("File '" + SelectedFile + ".bcd" + "' already exists!" + vbCrLf + _
+                    answer = MsgBox("File '" + SelectedFile + ".bcd" + "' already exists!" + vbCrLf + _
                                          "Overwrite?", vbYesNo, Nothing)
                 End If
-                If Not (file_handle = vbNo) Then
+                If Not (answer = vbNo) Then
 
                     Dim fs As System.IO.FileStream
                     fs = New System.IO.FileStream(tmp_str, IO.FileMode.Create, IO.FileAccess.Write)
@@ -836,10 +836,10 @@ Public Class File_Select
             Else
                 tmp_str = SelectedPath + "\" + SelectedFile + ".acd"
                 If System.IO.File.Exists(tmp_str) Then
-                    file_handle = MsgBox("File '" + SelectedFile + ".acd" + "' already exists!" + vbCrLf + _
+                    answer = MsgBox("File '" + SelectedFile + ".acd" + "' already exists!" + vbCrLf + _
                                          "Overwrite?", vbYesNo, Nothing)
                 End If
-                If Not (file_handle = vbNo) Then
+                If Not (answer = vbNo) Then
 
                     Dim my_file As New System.IO.StreamWriter(tmp_str)
 
@@ -871,7 +871,7 @@ Public Class File_Select
         Dim tmp_str1 As String
         Dim tmp_str2 As String
         Dim tmp_str3 As String
-        Dim file_handle As Integer
+        Dim answer As Integer
         Dim tmp_byte As Byte = CByte(MdiMain.ActiveMdiChild.Tag)
         Dim pos As Integer
 
@@ -887,11 +887,11 @@ Public Class File_Select
 
         tmp_str1 = SelectedPath + "\" + SelectedFile + ".inf"
         If System.IO.File.Exists(tmp_str1) Then
-            file_handle = MsgBox("File '" + SelectedFile + ".inf" + "' already exists!" + vbCrLf + _
+            answer = MsgBox("File '" + SelectedFile + ".inf" + "' already exists!" + vbCrLf + _
                                  "Overwrite?", vbYesNo, Nothing)
         End If
 
-        If Not (file_handle = vbNo) Then
+        If Not (answer = vbNo) Then
             System.IO.File.WriteAllText(tmp_str1, txt_Info.Text + vbCrLf + txt_Comment.Text)
             ' As in SaveCalcData, no control may be used after this Dispose.
             Me.Dispose()
@@ -900,11 +900,11 @@ Public Class File_Select
                 tmp_str2 = ".egy"
                 tmp_str1 = SelectedPath + "\" + SelectedFile + tmp_str2
                 If System.IO.File.Exists(tmp_str1) Then
-                    file_handle = MsgBox("File '" + SelectedFile + tmp_str2 + "' already exists!" + vbCrLf + _
+                    answer = MsgBox("File '" + SelectedFile + tmp_str2 + "' already exists!" + vbCrLf + _
                                          "Overwrite?", vbYesNo, Nothing)
                 End If
 
-                If Not (file_handle = vbNo) Then
+                If Not (answer = vbNo) Then
 
                     Dim my_file As New System.IO.StreamWriter(tmp_str1, False, System.Text.Encoding.ASCII)
 
@@ -931,11 +931,11 @@ Public Class File_Select
                 tmp_str2 = ".pos"
                 tmp_str1 = SelectedPath + "\" + SelectedFile + tmp_str2
                 If System.IO.File.Exists(tmp_str1) Then
-                    file_handle = MsgBox("File '" + SelectedFile + tmp_str2 + "' already exists!" + vbCrLf + _
+                    answer = MsgBox("File '" + SelectedFile + tmp_str2 + "' already exists!" + vbCrLf + _
                                          "Overwrite?", vbYesNo, Nothing)
                 End If
 
-                If Not (file_handle = vbNo) Then
+                If Not (answer = vbNo) Then
 
                     Dim my_file As New System.IO.StreamWriter(tmp_str1, False, System.Text.Encoding.ASCII)
 
@@ -1573,7 +1573,7 @@ Public Class File_Select
         End If
     End Sub
 
-    Private Sub Button_Test_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Ok.Click
+    Private Sub Button_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Ok.Click
         Dim file_name As String, tmp_string As String
 
         If SelectedFile <> String.Empty Then

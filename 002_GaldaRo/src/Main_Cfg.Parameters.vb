@@ -427,7 +427,7 @@ Partial Public Class Main_Cfg
         Dim dead_time As Byte
         Dim HVM_maxval As Byte
         Dim StartCounts As Integer
-        Dim CtrlOff As Byte
+        Dim HVC_Typ As Byte
         Dim Sensitiv As Byte
 
         Dim RBuf As Byte
@@ -490,17 +490,17 @@ Partial Public Class Main_Cfg
 
             ' HVC type codes are 1 for Max and 2 for COG; with neither checked, 0 is sent.
             If RBut_Max.Checked = True Then
-                CtrlOff = 1
+                HVC_Typ = 1
             End If
             If RBut_COG.Checked = True Then
-                CtrlOff = 2
+                HVC_Typ = 2
             End If
 
             ' Four hex digits hold at most 65535 counts, so the slider must stay at or below 655.
             ' Example: 1500 is sent as "05DC".
             echoback = Hex(StartCounts).PadLeft(4, "0"c) _
                      & Hex(Sensitiv).PadLeft(2, "0"c) _
-                     & Hex(CtrlOff).PadLeft(2, "0"c)
+                     & Hex(HVC_Typ).PadLeft(2, "0"c)
             USB_Ctrl_Trans("4004946B01FE04", echoback) ' write HVC parameter
 
             pwm_pfact = HSclBar_Prop.Value
