@@ -57,7 +57,7 @@ Partial Module Basic_Routines
         Next i
 
         ' Set before ShowDialog so the mode is in place while the dialog runs.
-        fsel_mode = 4
+        fsel_mode = SAVE_MMP
         File_Select.ShowDialog()
 
         MdiMain.Timer_Refresh.Enabled = True
@@ -121,7 +121,7 @@ Partial Module Basic_Routines
         Zoom_source = MdiMain.ActiveMdiChild.Tag 'Grep the Active Child Number
         ' A window with Zoom_Idx below 17 is rezoomed in place. Otherwise a new window is
         ' allocated and points back to this one through Zoom_Idx.
-        If child_property(Zoom_source).Zoom_Idx < 17 Then 'Parent window is a real graph,
+        If child_property(Zoom_source).Zoom_Idx < MAX_WIN_IDX Then 'Parent window is a real graph,
             'not a zoomed window
             w_new = Zoom_source 'child Idx for syncho Y-Val between Parent & Child
             win_name = child_property(Zoom_source).title 'Real Window Title
@@ -300,7 +300,7 @@ Partial Module Basic_Routines
 
             ' With Zoom_Idx 17 or above the window draws its own raw_data. Below that it draws the
             ' source's data, refreshed first while TSB_Refresh is visible.
-            If zoom_idx >= 17 Then
+            If zoom_idx >= MAX_WIN_IDX Then
                 zoom_idx = windx
             Else
                 If MdiMain.TSB_Refresh.Visible Then Zoom_Data(windx)
@@ -384,7 +384,7 @@ Partial Module Basic_Routines
 
         If graphs(windx).WindowState <> FormWindowState.Minimized And data_type > 0 Then
 
-            If zoom_idx >= 17 Then
+            If zoom_idx >= MAX_WIN_IDX Then
                 zoom_idx = windx
             End If
 
@@ -592,7 +592,7 @@ Partial Module Basic_Routines
                 End If
 
                 ' Below 17 the source window's data is drawn, otherwise the window's own.
-                If zoom_idx < 17 Then 'child is not a zoomed graph
+                If zoom_idx < MAX_WIN_IDX Then 'child is not a zoomed graph
                     idx = zoom_idx
                 Else 'draw zoomed data
                     idx = active_child
@@ -717,7 +717,7 @@ Partial Module Basic_Routines
             For ChildnNo = 1 To maxChildNo
                 ' Every window with Zoom_Idx below 17 is closed here; zoomed windows are only
                 ' repainted.
-                If child_property(ChildnNo).Zoom_Idx < 17 Then
+                If child_property(ChildnNo).Zoom_Idx < MAX_WIN_IDX Then
                     graphs(ChildnNo).Close()
                 Else
                     graphs(ChildnNo).PB_Plot.Refresh()

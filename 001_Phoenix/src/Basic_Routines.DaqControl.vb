@@ -97,7 +97,7 @@ Partial Module Basic_Routines
         ' fac 16, so lo_limit 100 is sent as "0640".
         fac = CInt(divider / EgyBins)
         Select Case mode
-            Case 0
+            Case ESC
                 MdiMain.Cursor = Cursors.Default
                 If mux_psd1_active > 0 Then
                     ' The bars are erased while EgyDiscrLims still holds the edited positions. The
@@ -107,7 +107,7 @@ Partial Module Basic_Routines
                 If mux_psd2_active > 0 Then
                     EgyBars_Clear(3)
                 End If
-                mouse_action = 0
+                mouse_action = SET_ZOOM
                 EgyDiscrLims(1) = child_property(1).lo_limit
                 EgyDiscrLims(2) = child_property(1).up_limit
                 If MUX_FLG Then
@@ -118,7 +118,7 @@ Partial Module Basic_Routines
                     MdiMain.TSB_Restart.Visible = True
                 End If
 
-            Case 1  ' start setting limits
+            Case DISCR  ' start setting limits
                 If MdiMain.TSM_Acqu_RestartButton.Checked Then
                     MdiMain.TSB_Restart.Visible = False
                 End If
@@ -165,10 +165,10 @@ Partial Module Basic_Routines
                     graphs(1).Focus()
                 End If
                 ' This is set before the plots are redrawn below.
-                mouse_action = 10
+                mouse_action = SET_LIM
                 If mux_psd1_active > 0 Then Plot_Child_Only(1)
                 If mux_psd2_active > 0 Then Plot_Child_Only(3)
-                ' Only mode 1 leaves here. Every other mode falls through to the code below that
+                ' Only mode DISCR leaves here. Every other mode falls through to the code below that
                 ' restores the toolbar and menus.
                 Exit Sub
 
@@ -213,7 +213,7 @@ Partial Module Basic_Routines
                 End If
 
         End Select
-        mouse_action = 0 ' in acquisition
+        mouse_action = SET_ZOOM ' in acquisition
         MdiMain.TSB_SetDisc.Visible = False
         MdiMain.TSB_EscDisc.Visible = False
         MdiMain.TSMI_Acquire.Enabled = True

@@ -23,9 +23,9 @@ Partial Friend Module Basic_Routines
     Try
       If DEV_FLG Then
 
-        If daq_status = 18 _
-          Or daq_status = 20 _
-          Or daq_status = 24 Then
+        If daq_status = Daq_State.a_DAQ _
+          Or daq_status = Daq_State.b_DAQ _
+          Or daq_status = Daq_State.Inject Then
           Cmd_Str = "400121DE04FB00"
         Else
           Cmd_Str = "400120DF04FB00"
@@ -36,7 +36,7 @@ Partial Friend Module Basic_Routines
         If sMsg = USBMsg_Ok Then
 
           ip = (MaxChans) * 4
-          sMsg = USB_Data_Xfer(4, DataStart, 4, ip, ParByte, LngData, maxy, data_sum)
+          sMsg = USB_Data_Xfer(USB_FULL_TRANSFER, DataStart, DataWidth, ip, ParByte, LngData, maxy, data_sum)
 
           If sMsg = USBMsg_Ok Then 'Data transfer is ok
             ' Once the transfer succeeds, DAT_FLG is set back to the value it had on entry.
@@ -127,20 +127,20 @@ Partial Friend Module Basic_Routines
 
     ' LT_FREQ_FLG is True when the Live Time value is counted in frames
     Select Case StopMode
-      Case 1, 2
-        If MULTI_DAQ = True Or daq_status = 20 _
-            Or daq_status = 24 Then
+      Case REAL, LIVE
+        If MULTI_DAQ = True Or daq_status = Daq_State.b_DAQ _
+            Or daq_status = Daq_State.Inject Then
           lt_max = PresetActFrame / 100
         Else
           lt_max = StopTime * (repeat_no + 1)
         End If
-      Case 3, 4
-        lt_max = 17280000
+      Case E_CTS, P_CTS
+        lt_max = MAX_TIME
     End Select
 
     ' A TrigMode whose low two bits equal 2 overrides the limit chosen by StopMode.
     If (TrigMode And 3) = 2 Then
-      lt_max = 17280000
+      lt_max = MAX_TIME
     End If
 
     If DET_Rate(ptr) > 0 Then
@@ -382,7 +382,7 @@ Partial Friend Module Basic_Routines
       End If
     Next ii
     If tsti < maxidx Then     ' Are there already dynamic Windows open
-      If maxidx < 17 Then       ' Save max return value for ubyte = 16
+      If maxidx < MAX_WIN_IDX Then       ' Save max return value for ubyte = 16
         ReDim Preserve graphs(maxidx + 1)
         ReDim Preserve child_property(maxidx + 1)
         GetNewWinIdx = maxidx + 1
@@ -496,7 +496,7 @@ Partial Friend Module Basic_Routines
         ' are red.
         For ii = min_x To max_upto
           backup = clr_data(ii - min_x)
-          brush = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, backup)
@@ -529,7 +529,7 @@ Partial Friend Module Basic_Routines
             ptr = dwg_data(ii) * scalefact
           End If
           clr_data(ii - min_x) = ptr
-          brush = CreatePen(0, 0, RGB(255, 0, 0))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(255, 0, 0))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, ptr)
@@ -561,7 +561,7 @@ Partial Friend Module Basic_Routines
         End If
         For ii = min_from + 1 To max_upto
           backup = clr_data(ii - min_x)
-          brush = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, backup)
@@ -590,7 +590,7 @@ Partial Friend Module Basic_Routines
             ptr = dwg_data(ii) * scalefact
           End If
           clr_data(ii - min_x) = ptr
-          brush = CreatePen(0, 0, RGB(fore(0), fore(1), fore(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(fore(0), fore(1), fore(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, ptr)
@@ -616,7 +616,7 @@ Partial Friend Module Basic_Routines
         End If
         For ii = max_upto + 1 To max_x
           backup = clr_data(ii - min_x)
-          brush = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, backup)
@@ -644,7 +644,7 @@ Partial Friend Module Basic_Routines
             ptr = dwg_data(ii) * scalefact
           End If
           clr_data(ii - min_x) = ptr
-          brush = CreatePen(0, 0, RGB(255, 0, 0))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(255, 0, 0))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, ptr)
@@ -665,11 +665,11 @@ Partial Friend Module Basic_Routines
           End If
         Next ii
 
-        If (mouse_action = 10 AndAlso _
+        If (mouse_action = SET_LIM AndAlso _
             ((windx = CHN_PHA) Or (MUX_FLG And windx = CHN_POS))) Then
           ' The pen colour is the inverse of the background, so the lines at EgyDiscrLims(dat_typ)
           ' and EgyDiscrLims(dat_typ + 1) stay visible.
-          brush = CreatePen(0, 0, RGB(255 Xor back(0), 255 Xor back(1), 255 Xor back(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(255 Xor back(0), 255 Xor back(1), 255 Xor back(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, EgyDiscrLims(dat_typ), 0, lpPoint)
           LineTo(hDC, EgyDiscrLims(dat_typ), GRAPH_MAX)
@@ -682,7 +682,7 @@ Partial Friend Module Basic_Routines
       Else
         For ii = min_x To max_x
           backup = clr_data(ii - min_x)
-          brush = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, backup)
@@ -711,7 +711,7 @@ Partial Friend Module Basic_Routines
             ptr = dwg_data(ii) * scalefact
           End If
           clr_data(ii - min_x) = ptr
-          brush = CreatePen(0, 0, RGB(fore(0), fore(1), fore(2)))
+          brush = CreatePen(PenStyle.PS_SOLID, 0, RGB(fore(0), fore(1), fore(2)))
           OBrush = SelectObject(hDC, brush)
           MoveToEx(hDC, ii, 0, lpPoint)
           LineTo(hDC, ii, ptr)

@@ -117,7 +117,7 @@ Partial Module Basic_Routines
                     y1 = scrnY(i - scrnmin - 1)
                     y2 = scrnY(i - scrnmin)
 
-                    BackPen = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+                    BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
                     AfterPen = SelectObject(graph_hdc, BackPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -163,7 +163,7 @@ Partial Module Basic_Routines
                     ' scrnmax - scrnmin, is written after the loops.
                     scrnY(i - scrnmin - 1) = y1
 
-                    AfterPen = CreatePen(0, 0, RGB(255, 0, 0))
+                    AfterPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(255, 0, 0))
                     afterY = SelectObject(graph_hdc, AfterPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -203,7 +203,7 @@ Partial Module Basic_Routines
                     y1 = scrnY(i - scrnmin - 1)
                     y2 = scrnY(i - scrnmin)
 
-                    BackPen = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+                    BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
                     AfterPen = SelectObject(graph_hdc, BackPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -238,7 +238,7 @@ Partial Module Basic_Routines
 
                     scrnY(i - scrnmin - 1) = y1
 
-                    AfterPen = CreatePen(0, 0, RGB(fore(0), fore(1), fore(2)))
+                    AfterPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(fore(0), fore(1), fore(2)))
                     afterY = SelectObject(graph_hdc, AfterPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -269,7 +269,7 @@ Partial Module Basic_Routines
                     y1 = scrnY(i - scrnmin - 1)
                     y2 = scrnY(i - scrnmin)
 
-                    BackPen = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+                    BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
                     AfterPen = SelectObject(graph_hdc, BackPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -305,7 +305,7 @@ Partial Module Basic_Routines
 
                     scrnY(i - scrnmin - 1) = y1
 
-                    AfterPen = CreatePen(0, 0, RGB(255, 0, 0))
+                    AfterPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(255, 0, 0))
                     afterY = SelectObject(graph_hdc, AfterPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -328,11 +328,11 @@ Partial Module Basic_Routines
                 Next
 
                 'Continue function only if MUX flag is active!
-                If mouse_action = 10 AndAlso (windx = 1 Or (MUX_FLG And windx = 3)) Then
+                If mouse_action = SET_LIM AndAlso (windx = 1 Or (MUX_FLG And windx = 3)) Then
 
                     ' Not on each background byte gives 255 - x, the complementary colour. For
                     ' example, back (0, 0, 64) gives a pen of (255, 255, 191).
-                    BackPen = CreatePen(0, 0, RGB(Not back(0), Not back(1), Not back(2)))
+                    BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(Not back(0), Not back(1), Not back(2)))
                     AfterPen = SelectObject(graph_hdc, BackPen)
                     ' EgyDiscrLims needs entries at data_typ and data_typ + 1. Each is drawn as a
                     ' vertical line from 0 to GRAPH_MAX.
@@ -355,7 +355,7 @@ Partial Module Basic_Routines
                     y1 = scrnY(i - scrnmin - 1)
                     y2 = scrnY(i - scrnmin)
 
-                    BackPen = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+                    BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
                     AfterPen = SelectObject(graph_hdc, BackPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -391,7 +391,7 @@ Partial Module Basic_Routines
 
                     scrnY(i - scrnmin - 1) = y1
 
-                    AfterPen = CreatePen(0, 0, RGB(fore(0), fore(1), fore(2)))
+                    AfterPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(fore(0), fore(1), fore(2)))
                     afterY = SelectObject(graph_hdc, AfterPen)
                     MoveToEx(graph_hdc, i - 1, y1, Nothing)
                     LineTo(graph_hdc, i, y2)
@@ -820,8 +820,8 @@ Partial Module Basic_Routines
                 Next
 
                 'Continue function only if MUX flag is active!
-                If mouse_action = 10 AndAlso (windx = 1 Or (MUX_FLG And windx = 3)) Then
-                    BackPen = CreatePen(0, 0, RGB(Not back(0), Not back(1), Not back(2)))
+                If mouse_action = SET_LIM AndAlso (windx = 1 Or (MUX_FLG And windx = 3)) Then
+                    BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(Not back(0), Not back(1), Not back(2)))
                     AfterPen = SelectObject(graph_hdc, BackPen)
                     MoveToEx(graph_hdc, EgyDiscrLims(windxtyp), 0, Nothing)
                     LineTo(graph_hdc, EgyDiscrLims(windxtyp), GRAPH_MAX)
@@ -902,7 +902,7 @@ Partial Module Basic_Routines
         Dim BackPen As Integer
         Dim AfterPen As Integer
 
-        BackPen = CreatePen(0, 0, RGB(back(0), back(1), back(2)))
+        BackPen = CreatePen(PenStyle.PS_SOLID, 0, RGB(back(0), back(1), back(2)))
         AfterPen = SelectObject(hdc, BackPen)
         MoveToEx(hdc, m_pos, y_val, Nothing)
         ' The erase covers the same MARK_LEN span as the drawn marker.
@@ -933,7 +933,7 @@ Partial Module Basic_Routines
             Case 4
                 mrk_clr = RGB(255, 255, 0) 'Yellow
         End Select
-        PlotPen = CreatePen(0, 0, mrk_clr)
+        PlotPen = CreatePen(PenStyle.PS_SOLID, 0, mrk_clr)
         AfterPen = SelectObject(hdc, PlotPen)
         MoveToEx(hdc, m_pos, y_val, Nothing)
         LineTo(hdc, m_pos, y_val + MARK_LEN)
@@ -963,7 +963,7 @@ Partial Module Basic_Routines
         FlatLine_AVG = AverageVal * scf + 0.5
 
         'Draw line in Flood mode
-        PlotPen = CreatePen(0, 7, mark_clr)
+        PlotPen = CreatePen(PenStyle.PS_SOLID, 7, mark_clr)
         AfterPen = SelectObject(hdc, PlotPen)
 
         ' The 7-pixel pen width must match the one in WinClearFlatLine.
@@ -993,7 +993,7 @@ Partial Module Basic_Routines
 
         bg_color = RGB(back(0), back(1), back(2))
 
-        BackPen = CreatePen(0, 7, bg_color)
+        BackPen = CreatePen(PenStyle.PS_SOLID, 7, bg_color)
         AfterPen = SelectObject(hdc, BackPen)
 
         MoveToEx(hdc, min, FlatLine_AVG, Nothing)

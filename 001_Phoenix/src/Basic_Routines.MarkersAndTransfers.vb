@@ -38,7 +38,7 @@ Partial Module Basic_Routines
 
             ' A nonzero marker 1 means the positions were already placed, so they are left where
             ' the user moved them.
-            If (mrk_windx = 17 And child_property(idx).marker(1) = 0) Then
+            If (mrk_windx = MAX_WIN_IDX And child_property(idx).marker(1) = 0) Then
                 ' Each marker sits in the middle of its quarter. For example, min 0 and max 1024
                 ' give a spacing of 256 and markers at 128, 384, 640 and 896.
                 mark_distance = Chan_range / 4
@@ -146,7 +146,7 @@ Partial Module Basic_Routines
         If mrk_windx = cnt Then
             ' A Zoom_Idx below 17 makes the readout use that window's data and channel count.
             ' Otherwise the window's own data is used.
-            If Zoomer_No < 17 Then
+            If Zoomer_No < MAX_WIN_IDX Then
                 data_windx = Zoomer_No
                 chan_limit = child_property(Zoomer_No).max_chan
             Else
@@ -184,7 +184,7 @@ Partial Module Basic_Routines
                                 ch = Format(CLng(raw_data(data_windx)(Chan_num) + child_property(cnt).min_y), "0.#")
                                 ' In FFT mode the channel is scaled by fft_x_fact, so the label
                                 ' shows a frequency-axis value instead of the channel.
-                                If child_property(cnt).calc_mode = 10 Then      'fft mode
+                                If child_property(cnt).calc_mode = CALC_FFT Then      'fft mode
                                     tb = Format(Chan_num * fft_x_fact, " #0.000e-0")
                                     mark_txt(elem) = mark_names(elem) & tb & "# / " & ch
                                 Else
@@ -599,7 +599,7 @@ Partial Module Basic_Routines
                     ' Each channel takes 4 bytes, so 1024 channels ask for 4096 bytes.
                     ChanNo = (Chan_lim * 4)   '4 data per channel (each 8 bits)
 
-                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, data_sum)
+                    daten_status = USB_Data_Xfer(USB_FULL_TRANSFER, DataStart, DataWidth, ChanNo, ParByte, data_single, maxy, data_sum)
 
                     If daten_status = USBMsg_Ok Then
 
@@ -696,7 +696,7 @@ Partial Module Basic_Routines
 
                     ChanNo = (Chan_lim * 4)   '4 data per channel (each 8 bits)
 
-                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, data_sum)
+                    daten_status = USB_Data_Xfer(USB_FULL_TRANSFER, DataStart, DataWidth, ChanNo, ParByte, data_single, maxy, data_sum)
 
                     If daten_status = USBMsg_Ok Then
 
@@ -775,7 +775,7 @@ Partial Module Basic_Routines
 
                     ChanNo = (Chan_lim * 4)   '4 data per channel (each 8 bits)
 
-                    daten_status = USB_Data_Xfer(4, DataStart, 4, ChanNo, ParByte, data_single, maxy, data_sum)
+                    daten_status = USB_Data_Xfer(USB_FULL_TRANSFER, DataStart, DataWidth, ChanNo, ParByte, data_single, maxy, data_sum)
 
                     If daten_status = USBMsg_Ok Then
 

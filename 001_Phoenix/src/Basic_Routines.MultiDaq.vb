@@ -275,7 +275,7 @@ Partial Module Basic_Routines
         vp = child_property(data_index).data_typ
         ' Only calculated data (fsel_mode 6) gets a comment. Every other mode returns an empty
         ' string.
-        If fsel_mode = 6 Then
+        If fsel_mode = SAVE_CLC Then
             hist_tab(1) = "Savitzky-Golay Smoothing"
             hist_tab(2) = "Derivated Savitzky-Golay Smoothing"
             hist_tab(3) = "Binominal Smoothing"

@@ -187,7 +187,7 @@ Partial Module Basic_Routines
 #Region "Structures Definitions"
     Public x_fact(5) As Double
     Public idx_positions(8) As Integer
-    Public multi_par(255, 1) As Long
+    Public multi_par(MAX_FRAMES, 1) As Long
     Public ini_path As String = Application.StartupPath + "\"
     Public raw_data(16)() As Integer
     Public mark_col(4) As Color
@@ -195,10 +195,10 @@ Partial Module Basic_Routines
     ''' <summary>
     ''' 17 (MAX_WIN_IDX) means no window is in fit, homogeneity, marker or linearity mode.
     ''' </summary>
-    Public fit_windx As Byte = 17
-    Public hom_windx As Byte = 17
-    Public mrk_windx As Byte = 17
-    Public lin_windx As Byte = 17
+    Public fit_windx As Byte = MAX_WIN_IDX
+    Public hom_windx As Byte = MAX_WIN_IDX
+    Public mrk_windx As Byte = MAX_WIN_IDX
+    Public lin_windx As Byte = MAX_WIN_IDX
     Public back(2) As Byte
     Public fore(2) As Byte
     Public draw_style As Byte = 1
@@ -222,7 +222,7 @@ Partial Module Basic_Routines
             last_status = daq_status
 
             'AUTO SAVE
-            If (daq_status = 18 Or daq_status = 20 Or daq_status = 24) And Not (daq_saved = True Or DAT_FLG = True) Then
+            If (daq_status = Daq_State.a_DAQ Or daq_status = Daq_State.b_DAQ Or daq_status = Daq_State.Inject) And Not (daq_saved = True Or DAT_FLG = True) Then
                 Call SaveMulti_DAQ()
             End If
 
@@ -287,13 +287,13 @@ Partial Module Basic_Routines
                 ' dynamic mode. Windows 5..17 fetch nothing here.
                 If Pwr_Mode = 0 And child_property(win_idx).Dyn_Flg Then
                     Select Case win_idx
-                        Case 1
+                        Case EGY_1
                             If mux_psd1_active > 0 Then Transfer_EGY1(raw_data(1))
-                        Case 3
+                        Case EGY_2
                             If mux_psd2_active > 0 Then Transfer_EGY2(raw_data(3))
-                        Case 2
+                        Case POS_1
                             If mux_psd1_active > 0 Then Transfer_POS1(raw_data(2))
-                        Case 4
+                        Case POS_2
                             If mux_psd2_active > 0 Then Transfer_POS2(raw_data(4))
                     End Select
                 End If
@@ -532,7 +532,7 @@ Partial Module Basic_Routines
         End If
 
         ' The status text is not written while a mouse action is in progress.
-        If mouse_action = 0 Then
+        If mouse_action = SET_ZOOM Then
             My.Forms.MdiMain.TSS_lbl_info.Text = status_str
         End If
     End Sub

@@ -72,12 +72,12 @@ Public Class CalcDiff
             ' ReDim takes the upper bound, so channels 0 to 99 give clr_data indexes 0 to 100.
             ReDim child_property(0).clr_data(Maxch - Minch + 1)
 
-            child_property(0).calc_mode = 2  ' set calculation mode for smoothing
+            child_property(0).calc_mode = CALC_DSG  ' set calculation mode for smoothing
             Calc_Counter += CByte(1)
             ' The counter stops at 31; on reaching 32 the increment is undone and no table entry
             ' is written.
             If Calc_Counter < 32 Then
-                Calc_Table(Calc_Counter) = 2
+                Calc_Table(Calc_Counter) = CALC_DSG
             Else : Calc_Counter -= CByte(1)
             End If
             Child_Init(0)

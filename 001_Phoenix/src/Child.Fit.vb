@@ -37,7 +37,7 @@ Partial Public Class Child
     Private Sub Fit_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PB_Plot.MouseUp
         If mouse_action <> SET_FIT Or fit_windx <> CByte(Tag) Or e.Button <> MouseButtons.Right Then Exit Sub
         fit_hi_chan = Fit_Channel(e.X)
-        mouse_action = 0
+        mouse_action = SET_ZOOM
         PB_Plot.Refresh()
         Plot_Child_Only(fit_windx)
     End Sub

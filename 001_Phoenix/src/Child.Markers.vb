@@ -59,7 +59,7 @@ Partial Public Class Child
     End Sub
 
     Private Sub Marker_PB_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PB_Plot.MouseUp
-        If mouse_action = SET_MARK Then mouse_action = 0
+        If mouse_action = SET_MARK Then mouse_action = SET_ZOOM
     End Sub
 
     Private Sub Marker_Label_Click(ByVal sender As Object, ByVal e As EventArgs) _

@@ -106,12 +106,11 @@ Public Class DAQ_Settings
         End If
 
         Select Case StopMode
-            Case 1, 2
-                ' This is the same time ceiling as txt_preset_Validating. 4294967295 is the
-                ' largest 32-bit unsigned value.
-                maxcnt = 17280000
-            Case 3, 4
-                maxcnt = 4294967295
+            Case REAL, LIVE
+                ' This is the same time ceiling as txt_preset_Validating.
+                maxcnt = MAX_TIME
+            Case E_CTS, P_CTS
+                maxcnt = MAX_COUNTS
         End Select
 
         ' Without an input trigger, the protocol supplies both the preset and the idle time. With
@@ -247,15 +246,15 @@ Public Class DAQ_Settings
         Basic_Routines.StopMode = CByte(cmb_stop_cond.SelectedIndex + 1)
 
         Select Case Basic_Routines.StopMode
-            Case 1, 2
+            Case REAL, LIVE
                 Basic_Routines.StopTime = CUInt(txt_preset.Text)
                 MdiMain.TSM_Acqu_EraseEgy.Enabled = True
                 MdiMain.TSM_Acqu_ErasePos.Enabled = True
-            Case 3
+            Case E_CTS
                 Basic_Routines.EgyStopCts = Convert.ToDouble(txt_preset.Text)
                 MdiMain.TSM_Acqu_EraseEgy.Enabled = False
                 MdiMain.TSM_Acqu_ErasePos.Enabled = True
-            Case 4
+            Case P_CTS
                 Basic_Routines.PosStopCts = Convert.ToDouble(txt_preset.Text)
                 MdiMain.TSM_Acqu_ErasePos.Enabled = False
                 MdiMain.TSM_Acqu_EraseEgy.Enabled = True
@@ -743,7 +742,7 @@ Public Class DAQ_Settings
         ' Accept_Param stores the current entries before File_Select runs. Reselecting StopMode
         ' afterwards reloads txt_preset from them.
         Accept_Param()
-        fsel_mode = 3
+        fsel_mode = OPEN_MMP
         File_Select.ShowDialog()
 
         Dim tmp_str As String = Me.lbl_MultiFile.Text
@@ -993,13 +992,13 @@ Public Class DAQ_Settings
                     Me.lbl_preset.Text = "Pre-Set Value: " + Format(Basic_Routines.StopTime, " ##,###,###,##0")
                 End If
                 ' The time ceiling is the same value used as maxcnt in Check_Multi.
-                If cnt_tmp > 17280000 Then
-                    Me.txt_preset.Text = Convert.ToString(CUInt(17280000))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(17280000), " ##,###,###,##0")
+                If cnt_tmp > MAX_TIME Then
+                    Me.txt_preset.Text = Convert.ToString(MAX_TIME)
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(MAX_TIME, " ##,###,###,##0")
                 End If
-                If (cnt_tmp - CDbl(17280000)) > 0 Then
-                    Me.txt_preset.Text = Convert.ToString(CUInt(17280000))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(17280000), " ##,###,###,##0")
+                If (cnt_tmp - MAX_TIME) > 0 Then
+                    Me.txt_preset.Text = Convert.ToString(MAX_TIME)
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(MAX_TIME, " ##,###,###,##0")
 
                 End If
                 If cnt_tmp < 1 Then
@@ -1009,10 +1008,10 @@ Public Class DAQ_Settings
                 ' The preset times (repeat_no + 1) must stay within the ceiling. For example,
                 ' repeat_no 1 with 9,000,000 gives 18,000,000, so the value is reset to
                 ' 8,640,000.
-                If cnt_tmp * (repeat_no + 1) > CUInt(17280000) Then
+                If cnt_tmp * (repeat_no + 1) > MAX_TIME Then
                     Beep()
-                    Me.txt_preset.Text = Convert.ToString(CUInt(17280000 \ (repeat_no + 1)))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(17280000 \ (repeat_no + 1)), " ##,###,###,##0")
+                    Me.txt_preset.Text = Convert.ToString(CUInt(MAX_TIME \ (repeat_no + 1)))
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(MAX_TIME \ (repeat_no + 1)), " ##,###,###,##0")
                 End If
 
             ElseIf cmb_stop_cond.SelectedIndex = 2 Then
@@ -1023,18 +1022,18 @@ Public Class DAQ_Settings
                 End If
                 ' The count ceiling is the largest 32-bit unsigned value, so CUInt cannot overflow
                 ' here.
-                If cnt_tmp > CDbl(4294967295) Then
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295), " ##,###,###,##0")
+                If cnt_tmp > MAX_COUNTS Then
+                    Me.txt_preset.Text = Convert.ToString(MAX_COUNTS)
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(MAX_COUNTS, " ##,###,###,##0")
                 End If
-                If (cnt_tmp - CDbl(4294967295)) > 0 Then
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295), " ##,###,###,##0")
+                If (cnt_tmp - MAX_COUNTS) > 0 Then
+                    Me.txt_preset.Text = Convert.ToString(MAX_COUNTS)
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(MAX_COUNTS, " ##,###,###,##0")
                 End If
-                If cnt_tmp * (repeat_no + 1) > CDbl(4294967295) Then
+                If cnt_tmp * (repeat_no + 1) > MAX_COUNTS Then
                     Beep()
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295 \ (repeat_no + 1)))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295 \ (repeat_no + 1)), " ##,###,###,##0")
+                    Me.txt_preset.Text = Convert.ToString(CUInt(MAX_COUNTS \ (repeat_no + 1)))
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(MAX_COUNTS \ (repeat_no + 1)), " ##,###,###,##0")
                 End If
             ElseIf cmb_stop_cond.SelectedIndex = 3 Then
                 tex_length = Me.txt_preset.Text.Length
@@ -1042,18 +1041,18 @@ Public Class DAQ_Settings
                     Me.txt_preset.Text = Convert.ToString(PosStopCts)
                     Me.lbl_preset.Text = "Pre-Set Value: " + Format(Basic_Routines.PosStopCts, " ##,###,###,##0")
                 End If
-                If cnt_tmp > CDbl(4294967295) Then
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295), " ##,###,###,##0")
+                If cnt_tmp > MAX_COUNTS Then
+                    Me.txt_preset.Text = Convert.ToString(MAX_COUNTS)
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(MAX_COUNTS, " ##,###,###,##0")
                 End If
-                If (cnt_tmp - CDbl(4294967295)) > 0 Then
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295), " ##,###,###,##0")
+                If (cnt_tmp - MAX_COUNTS) > 0 Then
+                    Me.txt_preset.Text = Convert.ToString(MAX_COUNTS)
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(MAX_COUNTS, " ##,###,###,##0")
                 End If
-                If (cnt_tmp * (repeat_no + 1)) > CDbl(4294967295) Then
+                If (cnt_tmp * (repeat_no + 1)) > MAX_COUNTS Then
                     Beep()
-                    Me.txt_preset.Text = Convert.ToString(CUInt(4294967295 \ (repeat_no + 1)))
-                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(4294967295 \ (repeat_no + 1)), " ##,###,###,##0")
+                    Me.txt_preset.Text = Convert.ToString(CUInt(MAX_COUNTS \ (repeat_no + 1)))
+                    Me.lbl_preset.Text = "Pre-Set Value: " + Format(CUInt(MAX_COUNTS \ (repeat_no + 1)), " ##,###,###,##0")
                 End If
 
             End If

@@ -568,7 +568,7 @@ Public Class File_Select
             Child_Init(new_win)
             child_property(new_win).data_typ = data_type
             child_property(new_win).Dyn_Flg = False
-            child_property(new_win).Zoom_Idx = 17
+            child_property(new_win).Zoom_Idx = MAX_WIN_IDX
             ReDim child_property(new_win).clr_data(child_property(new_win).max_chan)
             ' The window takes the array itself. dat_data is local, so nothing else refers to it.
             raw_data(new_win) = dat_data
@@ -1039,7 +1039,7 @@ Public Class File_Select
                         Child_Init(new_win)              ' Daten eintragen
                         child_property(new_win).data_typ = data_typ
                         child_property(new_win).Dyn_Flg = False
-                        child_property(new_win).Zoom_Idx = 17
+                        child_property(new_win).Zoom_Idx = MAX_WIN_IDX
                         ReDim child_property(new_win).clr_data(channel_ctr)
                         ' Only odd type codes get discriminator limits.
                         If (data_typ Mod 2) = 1 Then
@@ -1109,7 +1109,7 @@ Public Class File_Select
                                 Child_Init(new_win)              ' Daten eintragen
                                 child_property(new_win).data_typ = data_typ
                                 child_property(new_win).Dyn_Flg = False
-                                child_property(new_win).Zoom_Idx = 17
+                                child_property(new_win).Zoom_Idx = MAX_WIN_IDX
                                 ReDim child_property(new_win).clr_data(abschluss)
                                 If (data_typ Mod 2) = 1 Then
                                     Call GetDiscrLimits(new_win)
@@ -1174,7 +1174,7 @@ Public Class File_Select
                         Child_Init(new_win)              ' Daten eintragen
                         child_property(new_win).data_typ = data_typ
                         child_property(new_win).Dyn_Flg = False
-                        child_property(new_win).Zoom_Idx = 17
+                        child_property(new_win).Zoom_Idx = MAX_WIN_IDX
                         ReDim child_property(new_win).clr_data(abschluss)
                         If (data_typ Mod 2) = 1 Then
                             Call GetDiscrLimits(new_win)
@@ -1240,7 +1240,7 @@ Public Class File_Select
                         Child_Init(new_win)              ' Daten eintragen
                         child_property(new_win).data_typ = data_typ
                         child_property(new_win).Dyn_Flg = False
-                        child_property(new_win).Zoom_Idx = 17
+                        child_property(new_win).Zoom_Idx = MAX_WIN_IDX
                         ReDim child_property(new_win).clr_data(channel_ctr)
                         raw_data(new_win) = dat_data
                         If (data_typ Mod 2) = 1 Then

@@ -29,8 +29,8 @@ Partial Public Class MdiMain
         If child_property(ndx).max_y < 2 Then _
             MsgBox("Invalid content or zero-values!" & vbCrLf, MsgBoxStyle.Exclamation, " Invalid Data") : Return False
         '---------------------------------------------------------------------------------
-        If Calc_Counter > 32 Then
-            MsgBox("No more than " & CByte(32).ToString & " calculations are allowed on the same data?!", MsgBoxStyle.Information, " Repetitive Calculations")
+        If Calc_Counter > MaxNoCalcs Then
+            MsgBox("No more than " & MaxNoCalcs.ToString & " calculations are allowed on the same data?!", MsgBoxStyle.Information, " Repetitive Calculations")
             Return False
         End If
         Return True
@@ -41,7 +41,7 @@ Partial Public Class MdiMain
         Dim Vid As UShort = pDev.GetVid()
         ' Only the device with vendor 0x04B4 and product 0x1002 is handled. Detaching any other
         ' device changes nothing.
-        If (Vid = &H4B4 And Pid = &H1002) Then
+        If (Vid = VENDOR_ID And Pid = PRODUCT_ID) Then
             ' The refresh timer is stopped first so no further refresh runs against the absent
             ' device.
             Timer_Refresh.Enabled = False
@@ -63,20 +63,20 @@ Partial Public Class MdiMain
         '---------------------------------------------------------------------------
         '   Initialize the properties of the Data Acquisition Windows ...
         child_property(1).min_chan = 1 : child_property(1).max_chan = EgyBins
-        child_property(1).Dyn_Flg = True : child_property(1).Zoom_Idx = 17
+        child_property(1).Dyn_Flg = True : child_property(1).Zoom_Idx = MAX_WIN_IDX
         ' Arrays are sized to the bin count plus one, so indexes 1 to EgyBins match the channel
         ' numbers.
         ReDim raw_data(1)(EgyBins) : ReDim child_property(1).clr_data(EgyBins)
         child_property(2).min_chan = 1 : child_property(2).max_chan = PosBins
-        child_property(2).Dyn_Flg = True : child_property(2).Zoom_Idx = 17
+        child_property(2).Dyn_Flg = True : child_property(2).Zoom_Idx = MAX_WIN_IDX
         ReDim raw_data(2)(PosBins) : ReDim child_property(2).clr_data(PosBins)
         '   Initialize the properties of the Data Acquisition Windows ...
         If MUX_FLG Then
             child_property(3).min_chan = 1 : child_property(3).max_chan = EgyBins
-            child_property(3).Dyn_Flg = True : child_property(3).Zoom_Idx = 17
+            child_property(3).Dyn_Flg = True : child_property(3).Zoom_Idx = MAX_WIN_IDX
             ReDim raw_data(3)(EgyBins) : ReDim child_property(3).clr_data(EgyBins)
             child_property(4).min_chan = 1 : child_property(4).max_chan = PosBins
-            child_property(4).Dyn_Flg = True : child_property(4).Zoom_Idx = 17
+            child_property(4).Dyn_Flg = True : child_property(4).Zoom_Idx = MAX_WIN_IDX
             ReDim raw_data(4)(PosBins) : ReDim child_property(4).clr_data(PosBins)
         End If
     End Sub
@@ -202,7 +202,7 @@ Partial Public Class MdiMain
         ' The alternate setting is changed before the vendor and product check, so it is applied
         ' to any device that attaches. A nonzero return means failure.
         Dim iRet As UInteger = pDev.ChangeAlternateSetting(Intf_No, Alt_Setting)
-        If (Vid = &H4B4 And Pid = &H1002) Then  'This is our UsbDevice
+        If (Vid = VENDOR_ID And Pid = PRODUCT_ID) Then  'This is our UsbDevice
             TSS_lbl_info.Text = pDev.DeviceDescription
             '-------------------------------------------------------------
             If iRet Then

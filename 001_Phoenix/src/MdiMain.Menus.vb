@@ -20,7 +20,7 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 ' fit_windx 17 means no window is being fitted; only smaller values index graphs
                 ' and child_property. The old window is redrawn and gets its Dyn_Flg back from
                 ' Fit_Dyn_FLG before the index is cleared.
@@ -28,7 +28,7 @@ Partial Public Class MdiMain
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
             ' Must follow the two lines above, which still need the old index.
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             ' Set on every switch-off, whether or not a window was being fitted.
             PLOT_FLG = True
         End If
@@ -49,11 +49,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -73,11 +73,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -97,11 +97,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -121,11 +121,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -145,11 +145,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -169,11 +169,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -193,11 +193,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -217,11 +217,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -241,11 +241,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -266,11 +266,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -290,11 +290,11 @@ Partial Public Class MdiMain
             ' ----- already active, switch it off -----
             Type_of_Fit = 0
             ' ----- check to reset new parameters ------
-            If fit_windx < 17 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
-            fit_windx = 17
+            fit_windx = MAX_WIN_IDX
             PLOT_FLG = True
         End If
     End Sub
@@ -650,9 +650,9 @@ Partial Public Class MdiMain
 
         ' mrk_windx 17 means no marker window; markers are re-initialised in the old window before
         ' the index is cleared.
-        If mrk_windx < 17 Then
+        If mrk_windx < MAX_WIN_IDX Then
             Marker_Init(False, mrk_windx)
-            mrk_windx = 17
+            mrk_windx = MAX_WIN_IDX
         End If
 
         Dim long_str As String = "Move bars with mouse (left button) or cursor keys (+ 'Ctrl' for large steps). "
@@ -660,7 +660,7 @@ Partial Public Class MdiMain
         TSS_lbl_info.Text = long_str
 
         ' ----- Set the Energy Discriminator-limits  -----
-        Discr_Limits(1)
+        Discr_Limits(DISCR)
     End Sub
 #End Region
 
@@ -896,7 +896,7 @@ Partial Public Class MdiMain
                 ' Uses the hom_windx stored when flatness was switched on, which may differ from
                 ' the active child.
                 graphs(hom_windx).PB_Plot.Refresh() 'clear old plot
-                hom_windx = 17
+                hom_windx = MAX_WIN_IDX
             End If
             If child_property(Win_Index).Dyn_Flg Then
                 ' Not binds tighter than Or, so this reads (Not DAQ_FLG) Or DAT_FLG.
@@ -943,7 +943,7 @@ Partial Public Class MdiMain
                     ByVal e As System.EventArgs) Handles TSM_FileCalc.Click
         ' fsel_mode 5 must be set before the modal dialog opens; TSB_Open shows checked only while
         ' it is open.
-        fsel_mode = 5
+        fsel_mode = OPEN_CLC
         TSB_Open.Checked = True
         File_Select.ShowDialog()
         TSB_Open.CheckState = CheckState.Unchecked

@@ -15,10 +15,10 @@ Partial Public Class MdiMain
             save_typ = CByte(Get_ini_Para(my_path_name, 1, "APPLICATION", "savemode", 16, 0))
             StopMode = CByte(Get_ini_Para(my_path_name, 1, "APPLICATION", "StopMode", 16, 0))
             StopTime = CUInt(Get_ini_Para(my_path_name, 1, "APPLICATION", "StopTime", 9999999, 1))
-            EgyStopCts = CUInt(Get_ini_Para(my_path_name, 1, "APPLICATION", "stopcounts", 4294967295L, 0))
+            EgyStopCts = CUInt(Get_ini_Para(my_path_name, 1, "APPLICATION", "stopcounts", MAX_COUNTS, 0))
             ' The same key read with index 1 and 2 fills the energy and the position stop counts.
-            ' 4294967295 is UInt32.MaxValue, so CUInt never overflows at that bound.
-            PosStopCts = CUInt(Get_ini_Para(my_path_name, 2, "APPLICATION", "stopcounts", 4294967295L, 0))
+            ' MAX_COUNTS is UInt32.MaxValue, so CUInt never overflows at that bound.
+            PosStopCts = CUInt(Get_ini_Para(my_path_name, 2, "APPLICATION", "stopcounts", MAX_COUNTS, 0))
 
             ' Until a save happens, MeasurementSettings will offer to save before it restarts.
             daq_saved = False                                       ' just make sure...
@@ -141,8 +141,8 @@ Partial Public Class MdiMain
 
                 ' PSD-1 Changes of marker limits: We have to change Lower and Upper Limit,  
                 ' preset in case app has been started with Number Of Channels = 8192
-                child_property(1).lo_limit = CInt(child_property(1).lo_limit / CDbl(old_egybins) * CDbl(&H2000))
-                child_property(1).up_limit = CInt(child_property(1).up_limit / CDbl(old_egybins) * CDbl(&H2000))
+                child_property(1).lo_limit = CInt(child_property(1).lo_limit / CDbl(old_egybins) * MAX_BINS)
+                child_property(1).up_limit = CInt(child_property(1).up_limit / CDbl(old_egybins) * MAX_BINS)
 
                 ' now we can change the bins 
                 cmd_lsb = "400210EF01FE00"                             ' get LO-Discr-Limit
@@ -155,11 +155,11 @@ Partial Public Class MdiMain
                 Call USB_Ctrl_Trans(cmd_lsb, bin_typ)
 
                 ' calculate lower and upper limit corresponding to EgyBins ....
-                child_property(1).lo_limit = CInt(child_property(1).lo_limit / CDbl(&H2000) * EgyBins)
+                child_property(1).lo_limit = CInt(child_property(1).lo_limit / MAX_BINS * EgyBins)
                 ' Scaling down to fewer channels can round the lower limit to 0. The lower limit
                 ' is kept at channel 1 or above.
                 If child_property(1).lo_limit < 1 Then child_property(1).lo_limit = 1
-                child_property(1).up_limit = CInt(child_property(1).up_limit / CDbl(&H2000) * EgyBins)
+                child_property(1).up_limit = CInt(child_property(1).up_limit / MAX_BINS * EgyBins)
                 ' After rounding, the window can collapse or turn around. The upper limit is then
                 ' put 10 channels above the lower one.
                 If child_property(1).up_limit <= child_property(1).lo_limit Then child_property(1).up_limit = child_property(1).lo_limit + 10
@@ -167,8 +167,8 @@ Partial Public Class MdiMain
                 If MUX_FLG Then
                     ' PSD-1 Changes of marker limits: We have to change Lower and Upper Limit,  
                     ' preset in case app has been started with Number Of Channels = 8192
-                    child_property(3).lo_limit = CInt(child_property(3).lo_limit / CDbl(old_egybins) * CDbl(&H2000))
-                    child_property(3).up_limit = CInt(child_property(3).up_limit / CDbl(old_egybins) * CDbl(&H2000))
+                    child_property(3).lo_limit = CInt(child_property(3).lo_limit / CDbl(old_egybins) * MAX_BINS)
+                    child_property(3).up_limit = CInt(child_property(3).up_limit / CDbl(old_egybins) * MAX_BINS)
                     ' we have to take care in case of MUX-Operation...
                     cmd_lsb = "400210EF02FD00"                             ' get LO-Discr-Limit
                     Call USB_Ctrl_Trans(cmd_lsb, "")
@@ -176,9 +176,9 @@ Partial Public Class MdiMain
                     cmd_lsb = "400430CF01FE01"
                     Call USB_Ctrl_Trans(cmd_lsb, bin_typ)
                     ' calculate lower and upper limit corresponding to EgyBins ....
-                    child_property(3).lo_limit = CInt(child_property(3).lo_limit / CDbl(&H2000) * EgyBins)
+                    child_property(3).lo_limit = CInt(child_property(3).lo_limit / MAX_BINS * EgyBins)
                     If child_property(3).lo_limit < 1 Then child_property(3).lo_limit = 1
-                    child_property(3).up_limit = CInt(child_property(3).up_limit / CDbl(&H2000) * EgyBins)
+                    child_property(3).up_limit = CInt(child_property(3).up_limit / MAX_BINS * EgyBins)
                     If child_property(3).up_limit <= child_property(3).lo_limit Then child_property(3).up_limit = child_property(3).lo_limit + 10
                 End If
 
@@ -192,7 +192,7 @@ Partial Public Class MdiMain
                     For child_no = 1 To CByte(UBound(child_property))
                         ' &H11 (17) is the index used throughout for "no window". Only real child
                         ' indexes are checked here.
-                        If child_property(child_no).Zoom_Idx < &H11 Then
+                        If child_property(child_no).Zoom_Idx < MAX_WIN_IDX Then
                             If child_property(child_no).data_typ = 1 Then
                                 ' remove doc-child in such a case
                                 graphs(child_no).Close()
@@ -204,7 +204,7 @@ Partial Public Class MdiMain
                 End If
                 If mux_psd2_active > 0 Then
                     For child_no = 1 To CByte(UBound(child_property))
-                        If child_property(child_no).Zoom_Idx < &H11 Then
+                        If child_property(child_no).Zoom_Idx < MAX_WIN_IDX Then
                             If child_property(child_no).data_typ = 3 Then
                                 ' remove doc-child in such a case
                                 graphs(child_no).Close()
@@ -241,7 +241,7 @@ Partial Public Class MdiMain
                 ' children above.
                 If mux_psd1_active > 0 Then
                     For child_no = 1 To CByte(UBound(child_property))
-                        If child_property(child_no).Zoom_Idx < &H11 Then
+                        If child_property(child_no).Zoom_Idx < MAX_WIN_IDX Then
                             If child_property(child_no).data_typ = 2 Then
                                 ' remove doc-child in such a case
                                 graphs(child_no).Close()
@@ -253,7 +253,7 @@ Partial Public Class MdiMain
                 End If
                 If mux_psd2_active > 0 Then
                     For child_no = 1 To CByte(UBound(child_property))
-                        If child_property(child_no).Zoom_Idx < &H11 Then
+                        If child_property(child_no).Zoom_Idx < MAX_WIN_IDX Then
                             If child_property(child_no).data_typ = 4 Then
                                 ' remove doc-child in such a case
                                 graphs(child_no).Close()
@@ -322,7 +322,7 @@ Partial Public Class MdiMain
     ' Sub Routine to Open Raw-Data File(s)
     Private Sub OpenRawData()
 
-        fsel_mode = 1
+        fsel_mode = OPEN_DAQ
         TSB_Open.Checked = True
 
         File_Select.ShowDialog()
@@ -422,13 +422,13 @@ Partial Public Class MdiMain
         temp_wind = ActiveMdiChild.Tag
         If child_property(temp_wind).Dyn_Flg Then
             ' if raw-data or calculated data exists => select file and save =mode 2
-            fsel_mode = 2
+            fsel_mode = SAVE_DAQ
             TSB_Save.Checked = True
             File_Select.ShowDialog()
         Else
             If temp_wind = 0 Then
                 ' save of operation sheet
-                fsel_mode = 6
+                fsel_mode = SAVE_CLC
                 TSB_Save.Checked = True
                 ' The file box is shown modeless here. Any code after this line runs before the
                 ' user has picked a file.
@@ -606,13 +606,13 @@ ByVal e As System.EventArgs) Handles Me.RightToLeftLayoutChanged
 
         If flg Then
             mrk_windx = temp_wind
-            If hom_windx = 17 Then
+            If hom_windx = MAX_WIN_IDX Then
                 Call Marker_Show(temp_wind)
             End If
         Else
             ' 17 marks that no window holds markers. Timer_Clock_Tick then never matches
             ' mrk_windx.
-            mrk_windx = 17
+            mrk_windx = MAX_WIN_IDX
         End If
         Call ShowStatus()
 
@@ -684,9 +684,9 @@ ByVal e As System.EventArgs) Handles Me.RightToLeftLayoutChanged
     ByVal e As System.EventArgs _
     ) Handles TSB_EscDisc.Click
 
-        ' Discr_Limits(0) runs only while mouse_action is 10.
-        If mouse_action = 10 Then
-            Call Discr_Limits(0)
+        ' Discr_Limits(ESC) runs only while mouse_action is SET_LIM.
+        If mouse_action = SET_LIM Then
+            Call Discr_Limits(ESC)
         End If
 
         Call ShowStatus()
@@ -1019,12 +1019,12 @@ ByVal e As System.EventArgs) Handles Me.RightToLeftLayoutChanged
             type_of_fit = 0
             ' A fit window index below &H11 is a real child. Its plot is refreshed and its Dyn_Flg
             ' is put back from Fit_Dyn_FLG.
-            If fit_windx < &H11 Then
+            If fit_windx < MAX_WIN_IDX Then
                 graphs(fit_windx).PB_Plot.Refresh()
                 child_property(fit_windx).Dyn_Flg = Fit_Dyn_FLG
             End If
             ' &H11 leaves no fit window selected until the next fit is chosen.
-            fit_windx = &H11   '  set again to invlaid child_window ....
+            fit_windx = MAX_WIN_IDX   '  set again to invlaid child_window ....
             PLOT_FLG = True
         End If
 

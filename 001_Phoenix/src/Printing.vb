@@ -49,7 +49,7 @@ Public Class Printing
     Private Sub DrawPage(ByVal g As Graphics, ByVal area As Rectangle)
         Dim cp As ChildStatus = child_property(win_idx)
         ' A zoomed window draws the data of the window that Zoom_Idx names, as Plot_Child_Data does.
-        Dim src As Byte = If(cp.Zoom_Idx >= 17, win_idx, cp.Zoom_Idx)
+        Dim src As Byte = If(cp.Zoom_Idx >= MAX_WIN_IDX, win_idx, cp.Zoom_Idx)
         Dim data() As Integer = raw_data(src)
         Dim y As Single = area.Top
 
