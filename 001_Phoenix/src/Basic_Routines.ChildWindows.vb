@@ -11,7 +11,6 @@ Partial Module Basic_Routines
 
         Dim i As Byte, ActFrame As Byte
         Dim SendStr As String, Rec_Str As String
-        Dim short_value As Int64
         Dim Rec_State As Byte
         Dim str1 As String, str2 As String
 
@@ -24,7 +23,7 @@ Partial Module Basic_Routines
         Rec_Str = USB_Ctrl_Trans(SendStr, String.Empty)
         ' Characters 13-14 of the command give the expected reply length in bytes, doubled for hex
         ' characters: "02" expects 4 characters.
-        Rec_State = Convert.ToByte(Mid("C00353AC01FE02", 13, 2), 16) * 2
+        Rec_State = Convert.ToByte(Mid(SendStr, 13, 2), 16) * 2
         If Rec_Str.Length = Rec_State Then
             first_frame = Convert.ToByte(Mid(Rec_Str, 1, 2), 16)
             last_frame = Convert.ToByte(Mid(Rec_Str, 3, 4), 16)
@@ -45,14 +44,12 @@ Partial Module Basic_Routines
             Rec_State = Convert.ToByte(Mid(str1, 13, 2), 16) * 2
             If Rec_Str.Length = Rec_State Then
                 ' Parsed as Int64 so a 32-bit count with its top bit set stays positive.
-                short_value = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
-                multi_par(i - 1, 0) = short_value
+                multi_par(i - 1, 0) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
             End If
             Rec_Str = USB_Ctrl_Trans(str2, String.Empty)
             Rec_State = Convert.ToByte(Mid(str2, 13, 2), 16) * 2
             If Rec_Str.Length = Rec_State Then
-                short_value = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
-                multi_par(i - 1, 1) = short_value
+                multi_par(i - 1, 1) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
             End If
         Next i
 
@@ -281,9 +278,6 @@ Partial Module Basic_Routines
 
     Sub Plot_Child_Only(ByVal windx As Byte)
 
-        ' Same ln 2 as the module constant; Log(x) / LOG2 is log base 2.
-        Const LOG2 = 0.6931471805599453
-
         Dim zoom_idx As Byte
         Dim exp_scale As Int32
         Dim y_fact As Double
@@ -364,8 +358,6 @@ Partial Module Basic_Routines
     'Used from daq module.  Info already assigned so not needed
     '--------------------------------------------------------------------
     Sub Plot_Child_Data(ByVal windx As Byte)
-
-        Const LOG2 = 0.6931471805599453
 
         Dim zoom_idx As Byte
         Dim exp_scale As Int32

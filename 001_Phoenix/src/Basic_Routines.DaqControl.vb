@@ -63,7 +63,6 @@ Partial Module Basic_Routines
     Private Sub Save_Stop_Para()
         Dim hex_str As String
         Dim ini_file As String
-        Dim string_value As String
 
         ini_file = ini_path & INI_NAME
         ' Hex pads but never truncates. Values above 6 or 8 digits produce a longer string.
@@ -76,8 +75,7 @@ Partial Module Basic_Routines
         USB_Ctrl_Trans("4004A25D01FE04", hex_str)
         If DEV_FLG Then
             WritePrivateProfileString("APPLICATION", "StopTime", StopTime.ToString, ini_file)
-            string_value = EgyStopCts.ToString & "," & PosStopCts.ToString
-            WritePrivateProfileString("APPLICATION", "stopcounts", string_value, ini_file)
+            WritePrivateProfileString("APPLICATION", "stopcounts", EgyStopCts.ToString & "," & PosStopCts.ToString, ini_file)
             ' StopMode 0 is not written, so the INI keeps its previous value.
             If StopMode > 0 Then
                 WritePrivateProfileString("APPLICATION", "StopMode", StopMode.ToString, ini_file)
@@ -263,10 +261,10 @@ Partial Module Basic_Routines
                 i = CInt(Scale + 0.5)
             Case Is < 100
                 i = 10 * CInt(Scale / 10 + 0.5)
-            Case Is < GRAPH_MAX
+            Case Is < 1000
                 i = 100 * CInt(Scale / 100 + 0.5)
             Case Is < 10000
-                i = GRAPH_MAX * CInt(Scale / 1000 + 0.5)
+                i = 1000 * CInt(Scale / 1000 + 0.5)
             Case Else
                 i = 1
         End Select

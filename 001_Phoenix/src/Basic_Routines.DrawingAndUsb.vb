@@ -5,30 +5,6 @@ Imports Jungo.usb_lib
 
 Partial Module Basic_Routines
 
-#Region "USB message texts"
-#End Region
-
-#Region "USB Basic Routines"
-#End Region
-
-#Region "Controls size, position (other then Win32 API functions)"
-
-    ' Mouse markers handling
-
-    'Emitted Energy Distribution 
-
-    'Window referent/marker data
-
-    'Background/foreground colors 
-
-    'MUX
-
-    'Flood mode level line
-
-    Private d As Byte
-
-#End Region
-
 #Region "GDI support with API functions"
     ''' <summary>
     ''' scrnY(k) holds the screen y last drawn at column scrnmin + k. dwg_data is indexed by
@@ -558,7 +534,7 @@ Partial Module Basic_Routines
             End If
 
             bytes_done = 0
-            CtrlPipe.UsbPipeTransfer(is_read, options, data_buf, CType(msg_size, UInt32), bytes_done, my_report, timeout)
+            CtrlPipe.UsbPipeTransfer(is_read, options, data_buf, msg_size, bytes_done, my_report, timeout)
 
             'Sample returns message back into output string
             If is_read Then              ' optional return strg interested only in CTRL-IN transfer
@@ -680,7 +656,7 @@ Partial Module Basic_Routines
 
                     If Logflg Then
                         If (dwg_data(i) > 0) Then
-                            y1 = Math.Log(CDbl(dwg_data(i))) * scalefact
+                            y1 = Math.Log(dwg_data(i)) * scalefact
                         Else
                             y1 = 0
                         End If
@@ -739,7 +715,7 @@ Partial Module Basic_Routines
 
                     If Logflg Then
                         If (dwg_data(i) > 0) Then
-                            y1 = Math.Log(CDbl(dwg_data(i))) * scalefact
+                            y1 = Math.Log(dwg_data(i)) * scalefact
                         Else
                             y1 = 0
                         End If
@@ -792,7 +768,7 @@ Partial Module Basic_Routines
                         If (dwg_data(i) > 0) Then
                             ' CUInt throws on a negative product. That aborts the pass into the
                             ' Catch, and the remaining columns keep their old pixels.
-                            y1 = CUInt(Math.Log(CDbl(dwg_data(i))) * scalefact)
+                            y1 = CUInt(Math.Log(dwg_data(i)) * scalefact)
                         Else
                             y1 = 0
                         End If
@@ -854,7 +830,7 @@ Partial Module Basic_Routines
 
                     If Logflg Then
                         If (dwg_data(i) > 0) Then
-                            y1 = CUInt(Math.Log(CDbl(dwg_data(i))) * scalefact)
+                            y1 = CUInt(Math.Log(dwg_data(i)) * scalefact)
                         Else
                             y1 = 0
                         End If

@@ -438,15 +438,6 @@ Partial Module Basic_Routines
     ''' </summary>
     Public Sub Marker_Select(ByVal act_mark As Byte, ByVal idx As Byte)
 
-        Dim Chan_min As Int32
-        Dim Chan_max As Int32
-        Dim Chan_range As Int32
-
-        With child_property(idx)
-            Chan_min = .min_chan
-            Chan_max = .max_chan
-            Chan_range = Chan_max - Chan_min
-        End With
 
         ' All four labels go back to their default colors first, so only one label can stay
         ' highlighted.
@@ -486,15 +477,6 @@ Partial Module Basic_Routines
     ''' </summary>
     Public Sub Child_Init(ByVal idx As Byte)
 
-        Dim Chan_max As Int32
-        Dim Chan_min As Int32
-        Dim Chan_range As Int32
-
-        With child_property(idx)
-            Chan_min = .min_chan
-            Chan_max = .max_chan
-            Chan_range = Chan_max - Chan_min
-        End With
 
         Dim Chan_max_str As String
         Dim Chan_min_str As String

@@ -258,8 +258,8 @@ Partial Module Basic_Routines
         ' Frame i is read from row i-1 of multi_par, so first_frame must be at least 1.
         For i = first_frame To last_frame
             Multi_Info = Multi_Info & Format(i, "000") & Space(8)
-            Multi_Info = Multi_Info & Format(CDbl(multi_par(i - 1, 0) / low), "0,000,000.00") & Space(8)
-            Multi_Info = Multi_Info & Format(CDbl(multi_par(i - 1, 1) / tr_fac), "00,000,000.00") & ControlChars.NewLine
+            Multi_Info = Multi_Info & Format(multi_par(i - 1, 0) / low, "0,000,000.00") & Space(8)
+            Multi_Info = Multi_Info & Format(multi_par(i - 1, 1) / tr_fac, "00,000,000.00") & ControlChars.NewLine
         Next
     End Function
 
@@ -419,16 +419,16 @@ Partial Module Basic_Routines
 
         If MUX_FLG Then
             MyFile_Info += "Multiplexer" + ControlChars.NewLine
-            ' Below GRAPH_MAX the time is shown in msec, otherwise in seconds. Example: 50 * 10 *
+            ' Below 1000 the time is shown in msec, otherwise in seconds. Example: 50 * 10 *
             ' 2 = 1000 prints "1 sec".
             i = mux_psd1_active * 10 * rate_intgr
-            If i < GRAPH_MAX Then
+            If i < 1000 Then
                 MyFile_Info += String.Format("{0,5}PSD1: {1}msec." + ControlChars.NewLine, " ", i.ToString)
             Else
                 MyFile_Info += String.Format("{0,5}PSD1: {1} sec" + ControlChars.NewLine, " ", (i / 1000).ToString)
             End If
             i = mux_psd2_active * 10 * rate_intgr
-            If i < GRAPH_MAX Then
+            If i < 1000 Then
                 MyFile_Info += String.Format("{0,5}PSD2: {1}msec." + ControlChars.NewLine, " ", i.ToString)
             Else
                 MyFile_Info += String.Format("{0,5}PSD2: {1} sec" + ControlChars.NewLine, " ", (i / 1000).ToString)

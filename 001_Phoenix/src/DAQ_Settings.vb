@@ -16,7 +16,6 @@ Public Class DAQ_Settings
     Dim trg_on As Boolean
     Dim det_selector As Byte = 1
     Dim multi_protocol As String
-    Dim tmp_flg As Boolean
 
     ''' <summary>
     ''' Shows how the preset divides between the two detectors according to the multiplexer time
@@ -193,11 +192,9 @@ Public Class DAQ_Settings
     Private Sub Calc_Mem_Space()
         Dim multi_mem As Integer = 320
         Dim eff_bin As Integer
-        Dim hlp_bin As Integer
 
         If RAM_SIZE <> 0 Then multi_mem = 832
-        hlp_bin = save_typ And 3
-        Select Case hlp_bin
+        Select Case save_typ And 3
             Case 1
                 eff_bin = EgyBins
             Case 2
@@ -295,8 +292,8 @@ Public Class DAQ_Settings
 
         ' Without a multiplexer, mux_psd*_active keep their previous values.
         If MUX_FLG = True Then
-            mux_psd1_active = CInt(HSc_Det1.Value)
-            mux_psd2_active = CInt(HSc_Det2.Value)
+            mux_psd1_active = HSc_Det1.Value
+            mux_psd2_active = HSc_Det2.Value
         End If
 
         ' With one detector, the second time and loss fields show live time and ADC load instead
@@ -329,7 +326,6 @@ Public Class DAQ_Settings
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        Me.tmp_flg = MULTI_DAQ
 
         ' This item order fixes the StopMode numbering, and it is assumed by the SelectedIndex
         ' tests in Change_Psd_Time_Cts and txt_preset_Validating.
@@ -694,8 +690,7 @@ Public Class DAQ_Settings
         Dim rd_buffer As Byte
 
 
-        Dim cmd_str As String = "C00331CE01FE02"
-        result = Basic_Routines.USB_Ctrl_Trans(cmd_str, String.Empty)
+        result = Basic_Routines.USB_Ctrl_Trans(GET_FW_VERS, String.Empty)
         If result <> Basic_Routines.USBMsg_NoHW And Len(result) = 4 Then
             ' Only the first hex digit is kept. rd_buffer stays 0 when there is no hardware or the
             ' reply is not 4 characters, and the Multi tab is then kept.

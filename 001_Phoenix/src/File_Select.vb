@@ -53,8 +53,7 @@ Public Class File_Select
         ' On cancel, SelectedPath and SelectedFile stay unchanged.
         If MdiMain.SaveFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim SelectedPathAndFile As String = MdiMain.SaveFileDialog.FileName
-            Dim Path As String = System.IO.Path.GetDirectoryName(SelectedPathAndFile)
-            SelectedPath = Path
+            SelectedPath = System.IO.Path.GetDirectoryName(SelectedPathAndFile)
             ' The name after the last separator of the system: "C:\d\run.egy" gives "run.egy".
             SelectedFile = System.IO.Path.GetFileName(SelectedPathAndFile)
         End If
@@ -317,15 +316,15 @@ Public Class File_Select
 
                 End Select
                 ' The replacements below assume a three-character extension.
-                Dim tmp_long As Integer = InStrRev(FileName, ".")
-                If tmp_long = 0 Then
+                Dim dot_pos As Integer = InStrRev(FileName, ".")
+                If dot_pos = 0 Then
                     FileName = FileName + "." + FileExt
                 Else
                     ' Three digits before the dot mark a frame file from SaveMultiDaq, such as
                     ' "run_001.egy". Cutting its last eight characters, "_001.egy", gives
                     ' "run.inf", the single info file written for all frames. If that file is
                     ' missing, only the extension is swapped.
-                    If IsNumeric(Mid(FileName, tmp_long - 3, 3)) Then
+                    If IsNumeric(Mid(FileName, dot_pos - 3, 3)) Then
                         tmp_str = Mid(FileName, 1, FileName.Length - 8) + "." + FileExt
                         If Not My.Computer.FileSystem.FileExists(tmp_str) Then
                             FileName = Mid(FileName, 1, FileName.Length - 3) + FileExt
@@ -870,7 +869,6 @@ Public Class File_Select
     Private Sub SaveAcquData()
         Dim tmp_str1 As String
         Dim tmp_str2 As String
-        Dim tmp_str3 As String
         Dim answer As Integer
         Dim tmp_byte As Byte = CByte(MdiMain.ActiveMdiChild.Tag)
         Dim pos As Integer
@@ -911,15 +909,13 @@ Public Class File_Select
                     If mux_psd1_active > 0 Then
                         my_file.WriteLine("-1")
                         For ctr = 1 To child_property(1).max_chan
-                            tmp_str3 = CStr(raw_data(1)(ctr))
-                            my_file.WriteLine(tmp_str3)
+                            my_file.WriteLine(CStr(raw_data(1)(ctr)))
                         Next
                     End If
                     If mux_psd2_active > 0 Then
                         my_file.WriteLine("-2")
                         For ctr = 1 To child_property(3).max_chan
-                            tmp_str3 = CStr(raw_data(3)(ctr))
-                            my_file.WriteLine(tmp_str3)
+                            my_file.WriteLine(CStr(raw_data(3)(ctr)))
 
                         Next
                     End If
@@ -942,16 +938,14 @@ Public Class File_Select
                     If mux_psd1_active > 0 Then
                         my_file.WriteLine("-1")
                         For ctr = 1 To child_property(2).max_chan
-                            tmp_str3 = CStr(raw_data(2)(ctr))
-                            my_file.WriteLine(tmp_str3)
+                            my_file.WriteLine(CStr(raw_data(2)(ctr)))
 
                         Next
                     End If
                     If mux_psd2_active > 0 Then
                         my_file.WriteLine("-2")
                         For ctr = 1 To child_property(4).max_chan
-                            tmp_str3 = CStr(raw_data(4)(ctr))
-                            my_file.WriteLine(tmp_str3)
+                            my_file.WriteLine(CStr(raw_data(4)(ctr)))
                         Next
                     End If
                     my_file.Close()
@@ -1337,7 +1331,7 @@ Public Class File_Select
     ''' show the info and comment boxes and open the save dialog only on Ok.
     ''' </summary>
     Private Sub File_Select_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
-        Dim ini_path As String = Basic_Routines.ini_path & "Phoenix.ini"
+        Dim ini_file As String = Basic_Routines.ini_path & INI_NAME
 
         save_dat_typ = Basic_Routines.save_typ
         Select Case fsel_mode
@@ -1370,7 +1364,7 @@ Public Class File_Select
                 ChkBox_Egy.Checked = save_dat_typ And 1
                 ChkBox_Pos.Checked = ((save_dat_typ And 2) / 2)
 
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, DAQ_SAVE)
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, DAQ_SAVE)
                 FilePattern = "Phoenix|*.e??;*.p??|" & _
                               "Position|*.p??|" & _
                               "Energy|*.e??"
@@ -1401,7 +1395,7 @@ Public Class File_Select
                 Me.Height = (Button_Ok.Top + Button_Ok.Height + 46)
                 Button_Explorer.Enabled = False
 
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, CALC_SAVE)
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, CALC_SAVE)
                 FilePattern = "Calculation|*.acd;*.bcd;*.pcd;*.ecd"
                 CaptionTitle = " Save Calculated Data"
                 Me.Text = CaptionTitle
@@ -1430,14 +1424,14 @@ Public Class File_Select
 
                 ' The start folder comes from the Daq_Save key, while a save stores its folder
                 ' under MMP_Save.
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, DAQ_SAVE)
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, DAQ_SAVE)
                 Me.Text = " Save Multiple Data"
                 txt_Info.Text = Basic_Routines.Multi_Info
                 txt_Comment.Text = "User Comments" & vbCrLf
                 SelectedFile = MMP_SAVE
 
             Case OPEN_DAQ
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, DAQ_OPEN)
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, DAQ_OPEN)
                 CaptionTitle = " Open DAQ File"
                 FilePattern = "Phoenix|*.e??;*.p??|" & _
                               "Position|*.p??|" & _
@@ -1456,7 +1450,7 @@ Public Class File_Select
                 End If
 
             Case OPEN_CLC
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, CALC_OPEN)
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, CALC_OPEN)
                 CaptionTitle = " Open Calculation File"
                 FilePattern = "Calculation|*.acd;*.bcd|" & _
                               "All Files (*.*)|*.*"
@@ -1474,7 +1468,7 @@ Public Class File_Select
             Case OPEN_REF
                 ' This read uses the literal "ADD_Open". The Ok handler writes through ADD_OPEN,
                 ' so both must name the same key.
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, "ADD_Open")
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, "ADD_Open")
                 CaptionTitle = " Open Reference File"
                 FilePattern = "Phoenix|*.e??;*.p??|" & _
                               "Position|*.p??|" & _
@@ -1494,7 +1488,7 @@ Public Class File_Select
                 End If
 
             Case OPEN_MMP
-                SelectedPath = Basic_Routines.Get_File_Path(ini_path, 1, INI_SECT1, MMP_OPEN)
+                SelectedPath = Basic_Routines.Get_File_Path(ini_file, 1, INI_SECT1, MMP_OPEN)
                 FilePattern = "Protocol-File|*.mmp|" & _
                                "MTC-File|*.mtc|" & _
                                "Text-File|*.txt|" & _
@@ -1615,7 +1609,7 @@ Public Class File_Select
                         ' save_typ 1 gives "3", 2 gives "5" and 3 gives "7". The low bit marks a
                         ' finished save and the bits above it carry the energy/position selection.
                         tmp_string = Hex((save_typ * 2) - daq_saved) + Hex(StopMode)
-                        Call USB_Ctrl_Trans("4004A35C01FE01", tmp_string)
+                        Call USB_Ctrl_Trans(SET_MODES, tmp_string)
                     End If
 
                 Case SAVE_CLC
@@ -1633,7 +1627,7 @@ Public Class File_Select
                         save_typ = save_dat_typ
                         daq_saved = True
                         tmp_string = Hex((save_typ * 2) - daq_saved) + Hex(StopMode)
-                        Call USB_Ctrl_Trans("4004A35C01FE01", tmp_string)
+                        Call USB_Ctrl_Trans(SET_MODES, tmp_string)
                     End If
             End Select
         End If

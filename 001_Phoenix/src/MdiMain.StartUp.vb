@@ -54,7 +54,7 @@ Partial Public Class MdiMain
                             my_index += 1
                             ' For byte mm the pair starts at column 10 + 2*mm, e.g. mm = 0 reads
                             ' columns 10-11.
-                            my_data(my_index) = Mid((my_line), 11 + mm * 2 - 1, 2)
+                            my_data(my_index) = Mid(my_line, 11 + mm * 2 - 1, 2)
                             my_check += Convert.ToByte(my_data(my_index), 16)
                         Next
                     End If
@@ -289,7 +289,7 @@ Partial Public Class MdiMain
                 TSS_lbl_USB.Text = "USB-Device detached"
             End If
         Catch ex As Exception
-            MsgBox(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message).ToString, MsgBoxStyle.Exclamation, "Get Firmware String Error")
+            MsgBox(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message), MsgBoxStyle.Exclamation, "Get Firmware String Error")
             TSS_lbl_info.Text = "No response from Hardware! "
         End Try
     End Sub
@@ -353,7 +353,7 @@ Partial Public Class MdiMain
                 DEV_FLG = False
             End If
         Catch ex As Exception
-            MsgBox(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message).ToString, MsgBoxStyle.Exclamation, " Get Serial-Memory Status")
+            MsgBox(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message), MsgBoxStyle.Exclamation, " Get Serial-Memory Status")
         End Try
     End Sub
 #End Region
@@ -541,8 +541,8 @@ Partial Public Class MdiMain
             winkel_value = Get_ini_Para(my_path_name, 1, "FIT", "R_FACT", 99, 10)
             ' Both entries come from one value: 50 shows rho 2.00 on the left and 0.50 on the
             ' right.
-            TSM_FitLogNormalLeft.Text = "LOG-Normal _|\_ (rho=" & LTrim(Format(100 / winkel_value, "#0.00").ToString) & ")"
-            TSM_FitLogNormRight.Text = "LOG-Normal _/|_ (rho=" & LTrim(Format(winkel_value / 100, "#0.00").ToString) & ")"
+            TSM_FitLogNormalLeft.Text = "LOG-Normal _|\_ (rho=" & LTrim(Format(100 / winkel_value, "#0.00")) & ")"
+            TSM_FitLogNormRight.Text = "LOG-Normal _/|_ (rho=" & LTrim(Format(winkel_value / 100, "#0.00")) & ")"
 
             'read E_FACT
             winkel_value = Get_ini_Para(my_path_name, 1, "FIT", "E_FACT", 200, 50)
@@ -569,7 +569,7 @@ Partial Public Class MdiMain
             End If
 
         Catch ex As Exception
-            MsgBox(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message).ToString, MsgBoxStyle.Exclamation, " Get INI-Start-Up")
+            MsgBox(If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message), MsgBoxStyle.Exclamation, " Get INI-Start-Up")
         End Try
     End Sub
 #End Region

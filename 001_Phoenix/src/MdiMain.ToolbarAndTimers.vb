@@ -115,8 +115,7 @@ Partial Public Class MdiMain
     ' Sub Routine to Check Discriminator and DAQ-Settings
     Private Sub MeasurementSettings()
         Dim child_no As Byte
-        Dim old_egy() As Integer = {0, 0, 0, 0}
-        Dim paras, old_egybins, old_posbins As Integer
+        Dim old_egybins, old_posbins As Integer
         Dim reply As Boolean
         Dim cmd_lsb As String
 
@@ -337,8 +336,6 @@ Partial Public Class MdiMain
      ByVal e As System.EventArgs _
       ) Handles TSB_DAQStart.Click
 
-        Dim ret_val As Short = 0
-        Dim reply As Boolean
 
 
         ' A daq_status of 2 resumes a paused run. Otherwise the run starts fresh if none exists,

@@ -15,10 +15,8 @@ Public Class About
         Dim RevStatus As String
         Dim RevMajor, RevMinor As Byte
         Dim Purpose As Byte
-        Dim tmpString As String
 
-        tmpString = "C00331CE01FE02"
-        Result = USB_Ctrl_Trans(tmpString, "")
+        Result = USB_Ctrl_Trans(GET_FW_VERS, "")
         ' The reply is four hex digits: purpose, major release, then a two-digit minor release.
         ' "1203" shows "FW-Release: 2.3 (FRAM)", since the minor value prints without a leading
         ' zero.

@@ -286,7 +286,7 @@ Partial Public Class Main_Cfg
         Dim dwStatus As UInt32 = pDev.ChangeAlternateSetting(ulAltSetting, ulInterfaceNum)
 
         ' Only vendor 04B4, product 1002 is taken. Other devices are ignored.
-        If (VenID = &H4B4 And PdtID = &H1002) Then ' USB-Cfg
+        If (VenID = VENDOR_ID And PdtID = PRODUCT_ID) Then ' USB-Cfg
             If (dwStatus <> 0) Then
                 MsgBox(String.Format("Failed to change the device's setting to the one chosen: {0}", CStr(dwStatus)))
                 DEV_FLG = False
@@ -738,7 +738,7 @@ Init_Err:
 
         OpenFileDlg.Title = "Open HEX-File"
         OpenFileDlg.FileName = ""
-        OpenFileDlg.Filter = "(*." & "h86" & ")|*." & "h86" & "|All files (*.*)|*.*"
+        OpenFileDlg.Filter = "(*.h86)|*.h86|All files (*.*)|*.*"
         OpenFileDlg.FilterIndex = 1
         OpenFileDlg.RestoreDirectory = True
 

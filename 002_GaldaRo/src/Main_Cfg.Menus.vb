@@ -130,9 +130,7 @@ Partial Public Class Main_Cfg
 
         ' A Nothing comparison in VB also treats an empty string as no selection.
         If OpenFileDlg.FileName <> Nothing Then
-            Dim chkfile As String
-            chkfile = OpenFileDlg.FileName
-            Load_Config(chkfile)
+            Load_Config(OpenFileDlg.FileName)
             ' Printing becomes available only after a configuration has been loaded.
             TSM_FilePrint.Enabled = True
         End If
@@ -148,9 +146,7 @@ Partial Public Class Main_Cfg
         SaveFileDlg.ShowDialog()
 
         If SaveFileDlg.FileName <> Nothing Then
-            Dim chkfile As String
-            chkfile = SaveFileDlg.FileName
-            Save_Config(chkfile)
+            Save_Config(SaveFileDlg.FileName)
         End If
     End Sub
 

@@ -149,7 +149,7 @@ Partial Public Class Main_Cfg
             If echoback.Length = RecLength Then
                 ' echokey is the step count below 65535. Example: a range of 0xFC17 (64535) gives
                 ' 1000 steps.
-                echokey = CInt(65535 - Convert.ToInt32(Mid(echoback, 1, 4), 16)) ' HVM-Range
+                echokey = 65535 - Convert.ToInt32(Mid(echoback, 1, 4), 16) ' HVM-Range
                 If echokey = 0 Then
                     err_msg = "PWM steps"
                     MsgBox("Invalid Hardware Parameter" & vbCrLf & err_msg _
@@ -330,13 +330,12 @@ Partial Public Class Main_Cfg
                 Else
                     pwr_egy_bins = Convert.ToByte(Mid(echoback, 2, 1), 16)
                     pwr_pos_bins = Convert.ToByte(Mid(echoback, 1, 1), 16)
-                    Dim egy_range As Integer = CInt(2 ^ pwr_egy_bins)
                 End If
                 ' Bins are 2^(16 - position power) and 2^(14 - energy power). Example: the
                 ' defaults 4 and 2 give 4096 position and 4096 energy bins; 0x75 gives 512 and
                 ' 512.
-                lbl_Pos_Bins.Text = "Position-Bins: " & 2 ^ CInt(16 - pwr_pos_bins)
-                lbl_Egy_Bins.Text = "Energy-Bins: " & 2 ^ CInt(14 - pwr_egy_bins)
+                lbl_Pos_Bins.Text = "Position-Bins: " & 2 ^ (16 - pwr_pos_bins)
+                lbl_Egy_Bins.Text = "Energy-Bins: " & 2 ^ (14 - pwr_egy_bins)
 
             Else
                 Para_Error = True
@@ -407,7 +406,7 @@ Partial Public Class Main_Cfg
             RecLength = CByte(Convert.ToByte(Mid("C00310EF01FE01", 13, 2), 16) * 2)
 
             If echoback.Length = RecLength Then
-                DAQ_Status = CByte(Convert.ToByte(Mid(echoback, 1, 2), 16))
+                DAQ_Status = Convert.ToByte(Mid(echoback, 1, 2), 16)
             Else
                 Para_Error = True
             End If
@@ -527,19 +526,19 @@ Partial Public Class Main_Cfg
     End Sub
     Private Sub Set_Form_Items()
 
-        cmd_recv_par.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        cmd_xfer_par.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TSM_Tools_ReadConfig.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TSM_Tools_WriteConfig.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TSM_Tools_HWReset.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TSM_Tools_ResetMem.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TestsToolStripMenuItem.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TSM_Tools_SerNo.Enabled = CBool(DEV_FLG And Not DEV_ERR)
-        TSM_Show_Para.Enabled = CBool(DEV_FLG And Not DEV_ERR)
+        cmd_recv_par.Enabled = DEV_FLG And Not DEV_ERR
+        cmd_xfer_par.Enabled = DEV_FLG And Not DEV_ERR
+        TSM_Tools_ReadConfig.Enabled = DEV_FLG And Not DEV_ERR
+        TSM_Tools_WriteConfig.Enabled = DEV_FLG And Not DEV_ERR
+        TSM_Tools_HWReset.Enabled = DEV_FLG And Not DEV_ERR
+        TSM_Tools_ResetMem.Enabled = DEV_FLG And Not DEV_ERR
+        TestsToolStripMenuItem.Enabled = DEV_FLG And Not DEV_ERR
+        TSM_Tools_SerNo.Enabled = DEV_FLG And Not DEV_ERR
+        TSM_Show_Para.Enabled = DEV_FLG And Not DEV_ERR
 
         TSM_Tools_ChgPWD.Enabled = PWD_FLG
         ' Memory reset also needs the password.
-        TSM_Tools_ResetMem.Enabled = CBool(DEV_FLG And Not DEV_ERR) And PWD_FLG
+        TSM_Tools_ResetMem.Enabled = (DEV_FLG And Not DEV_ERR) And PWD_FLG
         TSM_Test_ADC.Enabled = PWD_FLG
         TSM_Test_MEM.Enabled = PWD_FLG
         TSM_Test_PWM.Enabled = PWD_FLG

@@ -14,7 +14,7 @@ Public Class SerialNo
         Dim myStr As String
         Dim tmp As String
 
-        myStr = "C0" + "03" + "43" + "BC" + "02" + "FD" + "10"
+        myStr = "C00343BC02FD10"
         tmp = USB_Ctrl_Trans(myStr, Nothing)
         If tmp.Length = 32 Then
             txt_SN_date.Text = Mid(tmp, 17, 4)
