@@ -11,7 +11,7 @@ Partial Module Basic_Routines
 
         Dim i As Byte, ActFrame As Byte
         Dim SendStr As String, Rec_Str As String
-        Dim Rec_State As Byte
+        Dim reply_len As Byte
         Dim str1 As String, str2 As String
 
         ' The refresh timer stays off while the USB exchanges and the modal dialog run, and is
@@ -23,8 +23,8 @@ Partial Module Basic_Routines
         Rec_Str = USB_Ctrl_Trans(SendStr, String.Empty)
         ' Characters 13-14 of the command give the expected reply length in bytes, doubled for hex
         ' characters: "02" expects 4 characters.
-        Rec_State = Convert.ToByte(Mid(SendStr, 13, 2), 16) * 2
-        If Rec_Str.Length = Rec_State Then
+        reply_len = Convert.ToByte(Mid(SendStr, 13, 2), 16) * 2
+        If Rec_Str.Length = reply_len Then
             first_frame = Convert.ToByte(Mid(Rec_Str, 1, 2), 16)
             last_frame = Convert.ToByte(Mid(Rec_Str, 3, 4), 16)
         End If
@@ -41,14 +41,14 @@ Partial Module Basic_Routines
             str1 = "C00354AB01" & Hex(i).PadLeft(2, "0"c) & "04"
             str2 = "C00355AA01" & Hex(i).PadLeft(2, "0"c) & "04"
             Rec_Str = USB_Ctrl_Trans(str1, String.Empty)
-            Rec_State = Convert.ToByte(Mid(str1, 13, 2), 16) * 2
-            If Rec_Str.Length = Rec_State Then
+            reply_len = Convert.ToByte(Mid(str1, 13, 2), 16) * 2
+            If Rec_Str.Length = reply_len Then
                 ' Parsed as Int64 so a 32-bit count with its top bit set stays positive.
                 multi_par(i - 1, 0) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
             End If
             Rec_Str = USB_Ctrl_Trans(str2, String.Empty)
-            Rec_State = Convert.ToByte(Mid(str2, 13, 2), 16) * 2
-            If Rec_Str.Length = Rec_State Then
+            reply_len = Convert.ToByte(Mid(str2, 13, 2), 16) * 2
+            If Rec_Str.Length = reply_len Then
                 multi_par(i - 1, 1) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
             End If
         Next i
@@ -223,7 +223,7 @@ Partial Module Basic_Routines
         Dim min_chan As Int32
         Dim zoom_idx As Byte
         Dim num_chan As Int32
-        Dim chan_date As Int32
+        Dim chan As Int32
         Dim mean_val As Double
         Dim sqr_sum As Double 'need higher resolution for summing squares
         Dim mean_string As String
@@ -250,8 +250,8 @@ Partial Module Basic_Routines
         ' Kept module-wide for the marker display.
         AverageVal = mean_val
 
-        For chan_date = min_chan To max_chan
-            sqr_sum = sqr_sum + (raw_data(zoom_idx)(chan_date) - mean_val) ^ 2
+        For chan = min_chan To max_chan
+            sqr_sum = sqr_sum + (raw_data(zoom_idx)(chan) - mean_val) ^ 2
         Next
 
         ' A single channel makes num_chan 0, so this divides by zero.
@@ -420,7 +420,6 @@ Partial Module Basic_Routines
         Dim len1 As Byte
         Dim idx1 As Byte
         Dim idx2 As Byte
-        Dim str1 As String = String.Empty
         Dim bufstr(64) As String
         Dim dat_fld_idx As Int32
         Dim byte_val As Byte

@@ -16,7 +16,7 @@ Partial Friend Module Basic_Routines
     Dim LngData(MaxChans) As UInt32
     Dim Cmd_Str As String
     Dim DAT_FLG_BAK As Boolean = DAT_FLG
-    Dim lByte(16) As UInt32
+    Dim ParWord(16) As UInt32
 
     ' Any exception is dropped, so an error part way through leaves the data and counters partly
     ' updated.
@@ -42,12 +42,12 @@ Partial Friend Module Basic_Routines
             ' Once the transfer succeeds, DAT_FLG is set back to the value it had on entry.
             DAT_FLG = DAT_FLG_BAK
             ' Each 4-byte group of ParByte is read little-endian into one 32-bit word. bIdx is
-            ' raised before use, so the first word goes to lByte(1) and lByte(0) stays unused.
-            ' DataStart must not exceed 64 bytes, or the index runs past lByte(16).
+            ' raised before use, so the first word goes to ParWord(1) and ParWord(0) stays unused.
+            ' DataStart must not exceed 64 bytes, or the index runs past ParWord(16).
             For ii = 0 To DataStart - 1 Step 4
               bIdx = bIdx + 1
               For ui = 0 To 3
-                lByte(bIdx) = lByte(bIdx) + ParByte(ii + ui) * (2 ^ (8 * ui))
+                ParWord(bIdx) = ParWord(bIdx) + ParByte(ii + ui) * (2 ^ (8 * ui))
               Next ui
             Next ii
 
@@ -57,33 +57,33 @@ Partial Friend Module Basic_Routines
               data(ii) = LngData(ii)
             Next ii
             child_property(4).max_y = CInt(maxy)
-            ' lByte(7) packs three fields: the top byte is total frames, the next byte is the
+            ' ParWord(7) packs three fields: the top byte is total frames, the next byte is the
             ' current frame minus one, and the low 16 bits are idle time. For &H03020010 this
             ' gives 3 frames, frame 3, idle 16.
-            TotalNoFrames = lByte(7) \ (2 ^ 24)
-            ActFrameNo = CInt((lByte(7) - TotalNoFrames * (2 ^ 24)) \ (2 ^ 16)) + 1
+            TotalNoFrames = ParWord(7) \ (2 ^ 24)
+            ActFrameNo = CInt((ParWord(7) - TotalNoFrames * (2 ^ 24)) \ (2 ^ 16)) + 1
 
-            IdleTime = lByte(7) - TotalNoFrames * (2 ^ 24) - (ActFrameNo - 1) * (2 ^ 16)
+            IdleTime = ParWord(7) - TotalNoFrames * (2 ^ 24) - (ActFrameNo - 1) * (2 ^ 16)
 
-            PresetActFrame = lByte(8)
+            PresetActFrame = ParWord(8)
 
-            ADC_Rate(1) = lByte(9)
-            EGY_Rate(1) = lByte(10)
-            POS_Rate(1) = lByte(11)
-            DET_Rate(1) = lByte(12)
-            RealTime(1) = lByte(13)
-            ' The upper 16 bits of lByte(14) hold the target value and the lower 16 bits hold the
+            ADC_Rate(1) = ParWord(9)
+            EGY_Rate(1) = ParWord(10)
+            POS_Rate(1) = ParWord(11)
+            DET_Rate(1) = ParWord(12)
+            RealTime(1) = ParWord(13)
+            ' The upper 16 bits of ParWord(14) hold the target value and the lower 16 bits hold the
             ' actual value.
-            HVC_TargetVal(1) = lByte(14) \ (2 ^ 16)
-            HVC_ActualVal(1) = lByte(14) - HVC_TargetVal(1) * (2 ^ 16)
-            LiveEndTime(1) = lByte(15)
+            HVC_TargetVal(1) = ParWord(14) \ (2 ^ 16)
+            HVC_ActualVal(1) = ParWord(14) - HVC_TargetVal(1) * (2 ^ 16)
+            LiveEndTime(1) = ParWord(15)
             ' Only the low six bits carry the status. This value selects the command string on the
             ' next call.
-            daq_status = lByte(16) And &H3F
+            daq_status = ParWord(16) And &H3F
 
-            ' lByte(5) is the low half and lByte(6) the high half of a 64-bit count. The sum is
+            ' ParWord(5) is the low half and ParWord(6) the high half of a 64-bit count. The sum is
             ' formed in Double, so it is exact only up to 2^53.
-            child_property(4).sum_cts = lByte(5) + (lByte(6) * 2 ^ 32)
+            child_property(4).sum_cts = ParWord(5) + (ParWord(6) * 2 ^ 32)
           ElseIf sMsg = USBMsg_BufSize Then
             Beep()
           End If

@@ -554,7 +554,7 @@ Partial Module Basic_Routines
 
         Dim ChanNo As Int32
         Dim bytepos As Int32
-        Dim framecount As Byte
+        Dim word_idx As Byte
         Dim daten_status As String = String.Empty
         Dim data_sum As Double
         Dim maxy As Double
@@ -589,12 +589,12 @@ Partial Module Basic_Routines
                         DAT_FLG = t_dat
 
                         ' The header bytes form little-endian 32-bit words. Bytes 0 to 3 build
-                        ' ParWord(1), because framecount starts at 0 and is raised first. ParWord
+                        ' ParWord(1), because word_idx starts at 0 and is raised first. ParWord
                         ' holds words 1 to 16, which is a DataStart of up to 64 bytes.
                         For ChanNo = 0 To DataStart - 1 Step 4
-                            framecount += 1
+                            word_idx += 1
                             For bytepos = 0 To 3
-                                ParWord(framecount) += ParByte(ChanNo + bytepos) * Pow(2, 8 * bytepos)
+                                ParWord(word_idx) += ParByte(ChanNo + bytepos) * Pow(2, 8 * bytepos)
                             Next bytepos
                         Next ChanNo
 
@@ -655,7 +655,7 @@ Partial Module Basic_Routines
 
         Dim ChanNo As Int32
         Dim bytepos As Int32
-        Dim framecount As Byte
+        Dim word_idx As Byte
         Dim daten_status As String = String.Empty
         Dim data_sum As Double
         Dim maxy As Double
@@ -685,9 +685,9 @@ Partial Module Basic_Routines
                         DAT_FLG = t_dat
 
                         For ChanNo = 0 To DataStart - 1 Step 4
-                            framecount += 1
+                            word_idx += 1
                             For bytepos = 0 To 3
-                                ParWord(framecount) += ParByte(ChanNo + bytepos) * Pow(2, 8 * bytepos)
+                                ParWord(word_idx) += ParByte(ChanNo + bytepos) * Pow(2, 8 * bytepos)
                             Next bytepos
                         Next ChanNo
 
@@ -734,7 +734,7 @@ Partial Module Basic_Routines
 
         Dim ChanNo As Int32
         Dim bytepos As Int32
-        Dim framecount As Byte
+        Dim word_idx As Byte
         Dim daten_status As String = String.Empty
         Dim data_sum As Double
         Dim maxy As Double
@@ -764,9 +764,9 @@ Partial Module Basic_Routines
                         DAT_FLG = t_dat
 
                         For ChanNo = 0 To DataStart - 1 Step 4
-                            framecount += 1
+                            word_idx += 1
                             For bytepos = 0 To 3
-                                ParWord(framecount) += ParByte(ChanNo + bytepos) * Pow(2, 8 * bytepos)
+                                ParWord(word_idx) += ParByte(ChanNo + bytepos) * Pow(2, 8 * bytepos)
                             Next bytepos
                         Next ChanNo
 

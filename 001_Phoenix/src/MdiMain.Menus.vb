@@ -541,7 +541,7 @@ Partial Public Class MdiMain
         ' ----- temporarily set timer to off -----
         Timer_Refresh.Enabled = False
 
-        Str_Send = "C003718E01FE02"
+        Str_Send = GET_HV_ACT1
         Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
         ' A reply of any other length skips both the toggle and the warning.
         If Ret_Val.Length = 4 Then
@@ -574,7 +574,7 @@ Partial Public Class MdiMain
         End If
 
         If MUX_FLG Then
-            Str_Send = "C003718E02FD02"
+            Str_Send = GET_HV_ACT2
             Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
             If Ret_Val.Length = 4 Then
                 If CInt((65535 - Convert.ToInt32(Ret_Val, 16)) * max_pwm) > 0 Then
@@ -767,7 +767,7 @@ Partial Public Class MdiMain
         TSS_lbl_info.BackColor = Color.OrangeRed
         TSS_lbl_info.ForeColor = Color.White
 
-        Str_Send = "C003718E01FE02"
+        Str_Send = GET_HV_ACT1
         Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
         ' Any reply other than four characters skips detector 1 entirely, with no message.
         If Ret_Val.Length = 4 Then
@@ -777,12 +777,12 @@ Partial Public Class MdiMain
             If HV_Range > 0 Then
                 ' ----- calculate new high voltage -----
                 New_Value = 65535 - HV_Range / max_pwm
-                Str_Send = "4004718E01FE02"
+                Str_Send = SET_HV_PREV1
                 ' PadLeft keeps the payload at four hex digits, e.g. 255 becomes "00FF".
                 Ret_Val = USB_Ctrl_Trans(Str_Send, Hex(New_Value).PadLeft(4, "0"c))
                 If Ret_Val = USBMsg_Ok Then
                     TSS_lbl_info.Text = " Decreasing High-Voltage of Detector 1"
-                    Str_Send = "400221DE01FE00"
+                    Str_Send = SET_HVM_OFF1
                     Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
                     If Ret_Val = USBMsg_Ok Then
                         ' Polls every 100 ms. A reply that is not four characters leaves HV_Range
@@ -790,7 +790,7 @@ Partial Public Class MdiMain
                         ' reads, about ten seconds plus transfer time, whether or not the voltage
                         ' reached zero.
                         Do While HV_Range > 0
-                            Str_Send = "C003718E01FE02"
+                            Str_Send = GET_HV_ACT1
                             Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
                             Delay(100)
                             If Ret_Val.Length = 4 Then
@@ -811,23 +811,23 @@ Partial Public Class MdiMain
             ' 2 would get fewer polls.
             Counter = 0
 
-            Str_Send = "C003718E02FD02"
+            Str_Send = GET_HV_ACT2
             Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
             If Ret_Val.Length = 4 Then
                 HV_Range = (65535 - Convert.ToInt32(Ret_Val, 16)) * max_pwm
                 If HV_Range > 0 Then
                     ' ----- calculate new high voltage -----
                     New_Value = 65535 - HV_Range / max_pwm
-                    Str_Send = "4004718E02FD02"
+                    Str_Send = SET_HV_PREV2
                     Ret_Val = USB_Ctrl_Trans(Str_Send, Hex(New_Value).PadLeft(4, "0"c))
 
                     If Ret_Val = USBMsg_Ok Then
                         TSS_lbl_info.Text = " Decreasing High-Voltage of Detector 2"
-                        Str_Send = "400221DE02FD00"
+                        Str_Send = SET_HVM_OFF2
                         Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
                         If Ret_Val = USBMsg_Ok Then
                             Do While HV_Range > 0
-                                Str_Send = "C003718E02FD02"
+                                Str_Send = GET_HV_ACT2
                                 Ret_Val = USB_Ctrl_Trans(Str_Send, String.Empty)
                                 Delay(100)
                                 If Ret_Val.Length = 4 Then

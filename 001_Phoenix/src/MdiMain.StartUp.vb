@@ -68,7 +68,7 @@ Partial Public Class MdiMain
             my_fwstring = my_data(my_index) & my_data(my_index - 1)
 
             'check for compatibility
-            test = USB_Ctrl_Trans("C00331CE01FE02", "")
+            test = USB_Ctrl_Trans(GET_FW_VERS, "")
 
             ' The type and version check runs only on a 4-character reply, so without hardware the
             ' update goes ahead unchecked.
@@ -239,10 +239,10 @@ Partial Public Class MdiMain
         Dim my_bufs As String
         Dim USB_BufSize As Byte : Dim SMEM_state As String
         Try
-            my_bufs = USB_Ctrl_Trans("C00331CE01FE02", "")
+            my_bufs = USB_Ctrl_Trans(GET_FW_VERS, "")
             ' The expected reply length is twice the last byte of the request: "02" gives 4 hex
             ' characters.
-            USB_BufSize = Convert.ToByte(Mid("C00331CE01FE02", 13, 2), 16) * 2
+            USB_BufSize = Convert.ToByte(Mid(GET_FW_VERS, 13, 2), 16) * 2
             If my_bufs.Length = USB_BufSize Then
                 If my_bufs = "0000" Then
                     'no hardware (demo mode)
@@ -375,14 +375,14 @@ Partial Public Class MdiMain
         save_typ = sty
         If res Then
             'Clear First Channel Position Data
-            USB_Ctrl_Trans("400210EF01FE00", "")
+            USB_Ctrl_Trans(SEL_DET1, "")
             USB_Ctrl_Trans("400140BF02FD00", "")
             ' While suspended (Pwr_Mode 1), the device is cleared but the local spectrum is not
             ' transferred.
             If Pwr_Mode = 0 Then Transfer_POS1(raw_data(2))
             ' The second channel is cleared only in multiplexer mode.
             If MUX_FLG Then
-                USB_Ctrl_Trans("400210EF02FD00", "")
+                USB_Ctrl_Trans(SEL_DET2, "")
                 USB_Ctrl_Trans("400140BF02FD00", "")
                 If Pwr_Mode = 0 Then Transfer_POS2(raw_data(4))
             End If
@@ -411,11 +411,11 @@ Partial Public Class MdiMain
         save_typ = sty
         If res Then
             'Clear First Channel
-            USB_Ctrl_Trans("400210EF01FE00", "")
+            USB_Ctrl_Trans(SEL_DET1, "")
             USB_Ctrl_Trans("400140BF01FE00", "")
             If Pwr_Mode = 0 Then Transfer_EGY1(raw_data(1))
             If MUX_FLG Then
-                USB_Ctrl_Trans("400210EF02FD00", "")
+                USB_Ctrl_Trans(SEL_DET2, "")
                 USB_Ctrl_Trans("400140BF01FE00", "")
                 If Pwr_Mode = 0 Then Transfer_EGY2(raw_data(3))
             End If

@@ -144,7 +144,7 @@ Partial Public Class MdiMain
                 child_property(1).up_limit = CInt(child_property(1).up_limit / CDbl(old_egybins) * MAX_BINS)
 
                 ' now we can change the bins 
-                cmd_lsb = "400210EF01FE00"                             ' get LO-Discr-Limit
+                cmd_lsb = SEL_DET1                             ' get LO-Discr-Limit
                 Call USB_Ctrl_Trans(cmd_lsb, "")
                 ' The device takes the energy bin count as a shift code, 14 - log2(EgyBins): 8192
                 ' gives "01", 1024 gives "04", 16 gives "0A". EgyBins must be a power of two;
@@ -169,7 +169,7 @@ Partial Public Class MdiMain
                     child_property(3).lo_limit = CInt(child_property(3).lo_limit / CDbl(old_egybins) * MAX_BINS)
                     child_property(3).up_limit = CInt(child_property(3).up_limit / CDbl(old_egybins) * MAX_BINS)
                     ' we have to take care in case of MUX-Operation...
-                    cmd_lsb = "400210EF02FD00"                             ' get LO-Discr-Limit
+                    cmd_lsb = SEL_DET2                             ' get LO-Discr-Limit
                     Call USB_Ctrl_Trans(cmd_lsb, "")
                     bin_typ = Hex(CByte(14 - (Math.Log(EgyBins) / Math.Log(2)))).PadLeft(2, "0")
                     cmd_lsb = "400430CF01FE01"
@@ -219,7 +219,7 @@ Partial Public Class MdiMain
             If PosBins <> old_posbins Then
                 ' change Number of Channels by user = Energy Bins for PulseShape Discriminator
                 ' now we can change the bins 
-                cmd_lsb = "400210EF01FE00"                             ' get LO-Discr-Limit
+                cmd_lsb = SEL_DET1                             ' get LO-Discr-Limit
                 Call USB_Ctrl_Trans(cmd_lsb, "")
                 ' Position bins use the code 16 - log2(PosBins): 8192 gives "03", 1024 gives "06",
                 ' 16 gives "0C". A PosBins above 65536 makes CByte throw OverflowException.
@@ -227,7 +227,7 @@ Partial Public Class MdiMain
                 cmd_lsb = "400430CF02FD01"
                 Call USB_Ctrl_Trans(cmd_lsb, bin_typ)
                 If MUX_FLG Then
-                    cmd_lsb = "400210EF02FD00"                             ' get LO-Discr-Limit
+                    cmd_lsb = SEL_DET2                             ' get LO-Discr-Limit
                     Call USB_Ctrl_Trans(cmd_lsb, "")
                     bin_typ = Hex(CByte(16 - (Math.Log(PosBins) / Math.Log(2)))).PadLeft(2, "0")
                     cmd_lsb = "400430CF02FD01"

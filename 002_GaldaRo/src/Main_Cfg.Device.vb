@@ -41,7 +41,7 @@ Partial Public Class Main_Cfg
         TSS_lbl_info.ForeColor = Color.White
         If mux_psd1_active > 0 Then
             ' Get present Voltage
-            cmd = "C003718E01FE02"
+            cmd = GET_HV_ACT1
             retval = USB_Ctrl_Trans(cmd, String.Empty)
             ' A reply that is not 4 hex characters skips this detector completely.
             If retval.Length = 4 Then
@@ -49,14 +49,14 @@ Partial Public Class Main_Cfg
                 i_voltage = (65535 - Convert.ToInt32(retval, 16)) * max_pwm
                 If i_voltage > 0 Then
                     TSS_lbl_info.Text = " Decreasing High-Voltage of Detector 1"
-                    cmd = "400221DE01FE00"
+                    cmd = SET_HVM_OFF1
                     retval = USB_Ctrl_Trans(cmd, String.Empty)
                     If retval = USBMsg_Ok Then
                         ' Polling gives up after 101 reads, about 10 s plus transfer time. It then
                         ' returns even if the voltage is still above zero.
                         While i_voltage > 0
                             ' Wait for high-voltage down
-                            cmd = "C003718E01FE02"
+                            cmd = GET_HV_ACT1
                             retval = USB_Ctrl_Trans(cmd, String.Empty)
                             Delay(100)
                             ' A malformed reply keeps the previous reading, so only the counter
@@ -77,18 +77,18 @@ Partial Public Class Main_Cfg
         If mux_psd2_active > 0 Then
             ' Get present Voltage
             cnt = 0
-            cmd = "C003718E02FD02"
+            cmd = GET_HV_ACT2
             retval = USB_Ctrl_Trans(cmd, String.Empty)
             If retval.Length = 4 Then
                 i_voltage = (65535 - Convert.ToInt32(retval, 16)) * max_pwm
                 If i_voltage > 0 Then
                     TSS_lbl_info.Text = " Decreasing High-Voltage of Detector 2"
-                    cmd = "400221DE02FD00"
+                    cmd = SET_HVM_OFF2
                     retval = USB_Ctrl_Trans(cmd, String.Empty)
                     If retval = USBMsg_Ok Then
                         While i_voltage > 0
                             ' Wait for high-voltage down
-                            cmd = "C003718E02FD02"
+                            cmd = GET_HV_ACT2
                             retval = USB_Ctrl_Trans(cmd, String.Empty)
                             Delay(100)
                             If retval.Length = 4 Then
@@ -401,11 +401,11 @@ Partial Public Class Main_Cfg
         Dim FWrel As String = Nothing
 
         Try
-            cmd = "C00331CE01FE02"
+            cmd = GET_FW_VERS
             ret_val = USB_Ctrl_Trans(cmd, Nothing)
             ' The last two hex digits of the command give the reply size in bytes. For example, 02
             ' means 4 hex characters are expected.
-            fw_lng = Convert.ToByte(Mid("C00331CE01FE02", 13, 2), 16) * 2
+            fw_lng = Convert.ToByte(Mid(GET_FW_VERS, 13, 2), 16) * 2
             If ret_val.Length <> fw_lng Then
                 DEV_FLG = False
                 MsgBox("Corresponding device could not be detected!" & vbCrLf &

@@ -402,8 +402,8 @@ Partial Public Class Main_Cfg
                 mux_psd2_active = 0
             End If
 
-            echoback = USB_Ctrl_Trans("C00310EF01FE01", Nothing)
-            RecLength = CByte(Convert.ToByte(Mid("C00310EF01FE01", 13, 2), 16) * 2)
+            echoback = USB_Ctrl_Trans(GET_DAQ_STAT, Nothing)
+            RecLength = CByte(Convert.ToByte(Mid(GET_DAQ_STAT, 13, 2), 16) * 2)
 
             If echoback.Length = RecLength Then
                 DAQ_Status = Convert.ToByte(Mid(echoback, 1, 2), 16)
@@ -439,7 +439,7 @@ Partial Public Class Main_Cfg
         Try
 
             ' Acquisition is stopped before any parameter is written.
-            USB_Ctrl_Trans("400210EF01FE00", Nothing)    ' Stop Data Acquisition
+            USB_Ctrl_Trans(SEL_DET1, Nothing)    ' Stop Data Acquisition
             USB_Ctrl_Trans("400430CF01FE01", CStr(pwr_egy_bins)) ' Number of Energy-Channels PSD1
             USB_Ctrl_Trans("400430CF02FD01", CStr(pwr_pos_bins)) ' Number of Position-Channels PSD1
             USB_Ctrl_Trans("400440BF02FD02", Hex(discr_lims(0)).PadLeft(4, "0"c))  ' PSD1-A, Low-Limit
@@ -447,7 +447,7 @@ Partial Public Class Main_Cfg
             ' With MUX, the channel and limit commands are repeated after the 02 command, this
             ' time carrying the detector 2 limits.
             If MUX_FLG = True Then
-                USB_Ctrl_Trans("400210EF02FD00", Nothing)    ' Stop Data Acquisition
+                USB_Ctrl_Trans(SEL_DET2, Nothing)    ' Stop Data Acquisition
                 USB_Ctrl_Trans("400430CF01FE01", CStr(pwr_egy_bins)) ' Number of Energy-Channels PSD2
                 USB_Ctrl_Trans("400430CF02FD01", CStr(pwr_pos_bins)) ' Number of Position-Channels PSD2
                 USB_Ctrl_Trans("400440BF02FD02", Hex(discr_lims(2)).PadLeft(4, "0"c))   ' PSD1-B, Low-Limit
@@ -580,7 +580,7 @@ Partial Public Class Main_Cfg
         echoback = USB_Ctrl_Trans("C00343BC02FD10", Nothing)
         ' SER_NO and FW_REV are stored as the raw hex replies.
         WritePrivateProfileString("GENERAL", "SER_NO", echoback, cfg_file)
-        echoback = USB_Ctrl_Trans("C00331CE01FE02", Nothing)
+        echoback = USB_Ctrl_Trans(GET_FW_VERS, Nothing)
         WritePrivateProfileString("GENERAL", "FW_REV", echoback, cfg_file)
 
         If MUX_FLG Then strBuf = "1"

@@ -4,7 +4,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Diagnostics
 Imports System.Threading
 
 Namespace Jungo.usb_lib
