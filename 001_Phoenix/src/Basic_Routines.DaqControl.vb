@@ -84,7 +84,6 @@ Partial Module Basic_Routines
     End Sub
 
     Public Sub Discr_Limits(ByVal mode As Byte)
-        Dim psd_idx As Byte
         Dim hex_str As String
         Dim fac As Integer
         Dim divider As Double
@@ -231,12 +230,11 @@ Partial Module Basic_Routines
         Dim Scale As Integer
         Dim x_pos As Integer
         Dim y_pos As Integer
-        Dim draw_one, draw_str As String
+        Dim draw_one As String
         Dim x_txt_font As New Font("Arial", 8, FontStyle.Regular)
         Dim draw_pen As New Pen(Color.Black, 1)
         Dim x_graph As Control
         Dim Graph As Graphics
-        Dim XPix As Integer
         Dim chan_min As Integer
         Dim chan_no As Integer
 
@@ -286,7 +284,6 @@ Partial Module Basic_Routines
     End Sub
 
     Private Sub EgyBars_Clear(ByVal idx As Byte)
-        Dim cfg As Integer
         Dim pnOld As Integer
         Dim pn As Integer
         Dim start_chan As Integer
@@ -323,7 +320,6 @@ Partial Module Basic_Routines
         Dim hex_str As String
         Dim ini_file As String
         Dim binary_str As String
-        Dim string_value As String
 
         ini_file = ini_path & INI_NAME
         ' Trigger, active detectors and stop parameters are sent only on a fresh start. Repeats
@@ -387,7 +383,6 @@ Partial Module Basic_Routines
 
     Private Sub Set_Detector(ByVal psd_idx As Byte)
         Dim hex_str As String
-        Dim i As Integer
         Dim idx As Integer
         Dim divider As Double
         Dim new_stop As Long
@@ -424,7 +419,6 @@ Partial Module Basic_Routines
     End Sub
 
     Public Sub DAQ_Start()
-        Dim Stop_STR As String
 
         MdiMain.Timer_Refresh.Enabled = False
         If Check4Save("Start New DAQ") Then
@@ -486,7 +480,7 @@ Partial Module Basic_Routines
         Dim ret_val As Integer
         Dim ch_pos As Integer
         Dim start_pos As Integer = 1
-        Dim j, k As Integer
+        Dim k As Integer
 
         tmp_str = Space(255)
         Get_File_Path = String.Empty
@@ -506,7 +500,6 @@ Partial Module Basic_Routines
     End Function
 
     Public Sub MenueItems_DaqStatus()
-        Dim Pause_Status As Boolean
         Dim Repeat_Status As Boolean
         Dim Continue_Status As Boolean
         Dim idx As Byte
@@ -584,7 +577,7 @@ Partial Module Basic_Routines
         Dim tmp_str As String
         Dim ch_pos As Integer
         Dim start_pos As Integer = 1
-        Dim j, k As Integer
+        Dim k As Integer
         Dim err_msg As String
 
 

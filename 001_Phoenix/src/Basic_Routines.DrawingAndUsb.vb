@@ -18,26 +18,19 @@ Partial Module Basic_Routines
         'This routine does not 'scroll' bitmap. It draws data in new color, then refreshes
         '  the old data with the background color
 
-        Dim referent As Integer
         Dim i, y1, y2, scrnmin, scrnmax As Integer
         Dim scrnY() As Integer
-        Dim mX_pos, mY_pos, afterY As Integer
+        Dim afterY As Integer
         Dim graph_hdc As Integer
         Dim gr As Graphics
         Dim pout As Integer
-        Dim tdata As Integer
-        Dim low_rng As Integer
-        Dim up_rng As Integer
         Dim greater_rng As Integer
         Dim lesser_rng As Integer
         Dim Logflg As Boolean
         Dim windxtyp As Byte
         Dim col_cnt As Integer
-        Dim PlotPen As Integer
         Dim BackPen As Integer
-        Dim FlatPen As Integer
         Dim AfterPen As Integer
-        Dim win_ptr As Integer
         Dim my_mark1, my_mark2, my_mark3, my_mark4 As Integer
 
         scrnY = child_property(windx).clr_data
@@ -494,7 +487,6 @@ Partial Module Basic_Routines
         Dim data_buf() As Byte = Nothing
         Dim my_report As Byte() = New Byte(7) {}
         Dim timeout As UInt32 = 1500
-        Dim tempbyte As Byte
         Dim bytes_done As UInt32
 
         i = 1
@@ -569,29 +561,21 @@ Partial Module Basic_Routines
         'This routine draws data points in the window windx. Most of variables are same as the
         'WinDrawDynLines procedure
 
-        Dim referent As Integer
-        Dim i, y1, y2, scrnmin, scrnmax As Integer
+        Dim i, y1, scrnmin, scrnmax As Integer
         Dim scrnY() As Integer
-        Dim mX_pos, mY_pos, afterY As Integer
         Dim graph_hdc As Integer
         Dim gr As Graphics
         Dim pout As Integer
-        Dim tdata As Integer
-        Dim low_rng As Integer
-        Dim up_rng As Integer
         Dim greater_rng As Integer
         Dim lesser_rng As Integer
         Dim Logflg As Boolean
         Dim windxtyp As Byte
         Dim col_cnt As Integer
-        Dim PlotPen As Integer
         Dim BackPen As Integer
-        Dim FlatPen As Integer
         Dim AfterPen As Integer
         Dim bg_color As Integer
         Dim plt_color As Integer
         Dim fr_color As Integer
-        Dim win_ptr As Integer
         Dim my_mark1, my_mark2, my_mark3, my_mark4 As Integer
 
         scrnY = child_property(windx).clr_data
