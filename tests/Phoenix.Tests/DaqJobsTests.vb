@@ -9,18 +9,6 @@ Imports Phoenix
 <Collection("UI")>
 Public Class DaqJobsTests
 
-    ''' <summary>Runs act on the first open form of type T as soon as it shows (a modal dialog).</summary>
-    Private Shared Sub OnDialog(Of T As Form)(ByVal act As Action(Of T))
-        Dim tm As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
-                                If f Is Nothing Then Return
-                                tm.Stop()
-                                act(f)
-                            End Sub
-        tm.Start()
-    End Sub
-
     ''' <summary>Leaves the board idle (its restart command) for the next test, and closes.</summary>
     Private Shared Sub CloseIdle(ByVal main As MdiMain)
         USB_Ctrl_Trans("400110EF03FC00")
