@@ -34,8 +34,9 @@ Partial Module Basic_Routines
         ' overflows. ReadDAQPara stores the decoded number plus 1.
         If MULTI_BRK Then ActFrame -= 1
 
-        ' Frame i goes to row i - 1 of multi_par. The first command's value goes to column 0 and
-        ' the second's to column 1. A reply of the wrong length leaves that cell as it was.
+        ' The series' frame i is measurement first_frame + i - 1, row first_frame + i - 2 of
+        ' multi_par. The first command's value goes to column 0 and the second's to column 1. A
+        ' reply of the wrong length leaves that cell as it was.
         For i = 1 To ActFrame
             'READ THE PSD -1 MULTIFRAME DATA
             str1 = "C00354AB01" & Hex(i).PadLeft(2, "0"c) & "04"
@@ -44,12 +45,12 @@ Partial Module Basic_Routines
             reply_len = Convert.ToByte(Mid(str1, 13, 2), 16) * 2
             If Rec_Str.Length = reply_len Then
                 ' Parsed as Int64 so a 32-bit count with its top bit set stays positive.
-                multi_par(i - 1, 0) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
+                multi_par(first_frame - 2 + i, 0) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
             End If
             Rec_Str = USB_Ctrl_Trans(str2, String.Empty)
             reply_len = Convert.ToByte(Mid(str2, 13, 2), 16) * 2
             If Rec_Str.Length = reply_len Then
-                multi_par(i - 1, 1) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
+                multi_par(first_frame - 2 + i, 1) = Convert.ToInt64(Mid(Rec_Str, 1, 8), 16)
             End If
         Next i
 

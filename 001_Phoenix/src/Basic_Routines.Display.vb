@@ -363,7 +363,7 @@ Partial Friend Module Basic_Routines
 
   ''' <summary>
   ''' Returns the first free slot from 5 (with MUX) or 3 upward; a slot is free while its data_typ
-  ''' is 0. With no free slot, both arrays grow by one, up to index 17.
+  ''' is 0. With no free slot, both arrays grow by one, up to index 16.
   ''' </summary>
   Public Function GetNewWinIdx() As Byte
     Dim tsti, maxidx As Byte
@@ -382,7 +382,7 @@ Partial Friend Module Basic_Routines
       End If
     Next ii
     If tsti < maxidx Then     ' Are there already dynamic Windows open
-      If maxidx < MAX_WIN_IDX Then       ' Save max return value for ubyte = 16
+      If maxidx < MAX_WIN_IDX - 1 Then       ' Save max return value for ubyte = 16
         ReDim Preserve graphs(maxidx + 1)
         ReDim Preserve child_property(maxidx + 1)
         GetNewWinIdx = maxidx + 1

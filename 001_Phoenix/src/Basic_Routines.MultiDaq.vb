@@ -555,6 +555,7 @@ Partial Module Basic_Routines
         Else
             daq_status = 1
             DAQ_FLG = True
+            MenueItems_DaqStatus()
         End If
         MdiMain.Timer_Refresh.Enabled = True
     End Sub

@@ -121,7 +121,6 @@ Partial Class DAQ_Settings
         '
         Me.Button_Ok.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.Button_Ok.CausesValidation = False
-        Me.Button_Ok.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Button_Ok.Location = New System.Drawing.Point(4, 5)
         Me.Button_Ok.Margin = New System.Windows.Forms.Padding(4, 5, 4, 5)
         Me.Button_Ok.Name = "Button_Ok"

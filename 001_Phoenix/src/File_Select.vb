@@ -555,6 +555,8 @@ Public Class File_Select
             mFile.Close()
 
             new_win = GetNewWinIdx()
+            ' 0 means no window index was returned, and the data are then not shown.
+            If new_win = 0 Then Exit Sub
             child_property(new_win).min_chan = 1
             ' Channels are stored from 1, as SaveCalcData writes them from min_chan; the read of
             ' the end of the file stored one more, a 0.

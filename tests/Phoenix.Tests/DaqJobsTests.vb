@@ -74,6 +74,17 @@ Public Class DaqJobsTests
                    Assert.Equal(1, CInt(daq_status))
                    Dim first = Egy1Sum()
                    Assert.True(Ui.Pump(2000, Function() Egy1Sum() > first))
+                   ' Each Break pauses, also the one after a Continue.
+                   For n = 1 To 2
+                       Assert.True(main.TSM_Acqu_Break.Enabled, "Break " & n)
+                       main.TSM_Acqu_Break.PerformClick()
+                       Ui.Pump(300)
+                       Dim paused = Egy1Sum()
+                       Ui.Pump(500)
+                       Assert.Equal(paused, Egy1Sum())
+                       main.TSM_Acqu_Cont.PerformClick()
+                       Assert.True(Ui.Pump(2000, Function() Egy1Sum() > paused))
+                   Next
                    PhoenixApp.Close(main)
                End Sub)
     End Sub
@@ -93,17 +104,26 @@ Public Class DaqJobsTests
                        StopTime = 0
                        Get_DAQ_Settings()
                        Assert.Equal(7UI, StopTime)
-                       ' An empty preset is refused with a message, and the dialog's result is not OK.
-                       OnDialog(Of DAQ_Settings)(Sub(d)
-                                                     d.txt_preset.Text = ""
-                                                     d.Button_Ok.PerformClick()
-                                                     Assert.Equal(DialogResult.None, d.DialogResult)
-                                                     d.txt_preset.Text = "9"
-                                                     d.Button_Cancel.PerformClick()
-                                                 End Sub)
-                       main.TSB_Set_Measurement.PerformClick()
-                       Get_DAQ_Settings()
-                       Assert.Equal(7UI, StopTime)
+                       ' An empty preset is refused with a message and the dialog stays open: Cancel
+                       ' then keeps the preset, and OK after a correction takes it.
+                       For Each button As DialogResult In {DialogResult.Cancel, DialogResult.OK}
+                           Dim stayed = False
+                           OnDialog(Of DAQ_Settings)(Sub(d)
+                                                         d.txt_preset.Text = ""
+                                                         d.Button_Ok.PerformClick()
+                                                         d.txt_preset.Text = "9"
+                                                         Dim later As New Timer With {.Interval = 200, .Enabled = True}
+                                                         AddHandler later.Tick, Sub()
+                                                                                    later.Dispose()
+                                                                                    stayed = d.Visible
+                                                                                    If button = DialogResult.OK Then d.Button_Ok.PerformClick() Else d.Button_Cancel.PerformClick()
+                                                                                End Sub
+                                                     End Sub)
+                           main.TSB_Set_Measurement.PerformClick()
+                           Assert.True(stayed)
+                           Get_DAQ_Settings()
+                           Assert.Equal(If(button = DialogResult.OK, 9UI, 7UI), StopTime)
+                       Next
                        Assert.Contains(Ui.Boxes, Function(b) b.Contains("Pre-Set Value not defined!"))
                        Ui.Answer = DialogResult.OK
                    Finally
@@ -389,11 +409,11 @@ Public Class DaqJobsTests
         Ui.Run(Sub()
                    Dim main = PhoenixApp.Start(board:=True)
                    Try
-                       ' Two frames of 1 s idle and 1 s real time, energy saved.
+                       ' Measurements 2 and 3 of the protocol, of 1 s idle and 1 s real time, energy saved.
                        StopMode = 1 : TrigMode = 0 : save_typ = 1 : daq_saved = False
-                       ReDim multi_par(1, 1)
-                       multi_par(0, 0) = 1 : multi_par(0, 1) = 1 : multi_par(1, 0) = 1 : multi_par(1, 1) = 1
-                       first_frame = 1 : last_frame = 2 : MULTI_DAQ = True
+                       ReDim multi_par(2, 1)
+                       multi_par(0, 0) = 9 : multi_par(0, 1) = 9 : multi_par(1, 0) = 1 : multi_par(1, 1) = 1 : multi_par(2, 0) = 1 : multi_par(2, 1) = 1
+                       first_frame = 2 : last_frame = 3 : MULTI_DAQ = True
                        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "i4_multi")
                        IO.Directory.CreateDirectory(dir)
                        Dim info As String = Nothing
@@ -411,7 +431,8 @@ Public Class DaqJobsTests
                        Assert.True(Ui.Pump(1500, Function() main.TSS_lbl_info.Text.Contains("Multiple DAQs: no. 1 of 2")), main.TSS_lbl_info.Text)
                        Assert.True(Ui.Pump(6000, Function() info IsNot Nothing), main.TSS_lbl_info.Text)
                        Assert.Contains("High-VoltagePSD1", info)
-                       Assert.Contains("002", info)
+                       ' The table lists the measurements run, with the board's read-back converted to s.
+                       Assert.Contains("002        0,000,001.00        00,000,001.00" & vbCrLf & "003        0,000,001.00        00,000,001.00", info)
                        Dim e1 = IO.File.ReadAllLines(IO.Path.Combine(dir, "run_001.egy"))
                        Dim e2 = IO.File.ReadAllLines(IO.Path.Combine(dir, "run_002.egy"))
                        Assert.True(IO.File.Exists(IO.Path.Combine(dir, "run.inf")))

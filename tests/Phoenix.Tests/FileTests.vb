@@ -309,6 +309,15 @@ Public Class FileTests
                        Assert.Equal({3, 8, 5, 1}, Channels(idx))
                        Assert.Equal({1.0, 17.0}, {child_property(idx).min_y, child_property(idx).sum_cts})
                        Assert.Equal({1, 4}, {child_property(idx).lo_limit, child_property(idx).up_limit})
+                       ' Windows open up to index 16; the next one is refused and Phoenix runs on.
+                       Do While UBound(graphs) < 16
+                           Open(main, main.TSM_FileCalc, file)
+                       Loop
+                       Open(main, main.TSM_FileCalc, file)
+                       Assert.Contains(Ui.Boxes, Function(b) b.Contains("To open a new window first close other windows."))
+                       Assert.Equal(16, UBound(graphs))
+                       Assert.Equal({3, 8, 5, 1}, Channels(16))
+                       Assert.Equal("Calculated Data: test", child_property(0).title)
                    Finally
                        PhoenixApp.Close(main)
                    End Try
