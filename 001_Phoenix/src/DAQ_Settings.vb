@@ -892,7 +892,6 @@ Public Class DAQ_Settings
         ' A preset that is not a number is refused, and no setting is taken from the dialog.
         If Not IsNumeric(txt_preset.Text) Then
             MsgBox("Pre-Set Value not defined!", 0 + MsgBoxStyle.Exclamation, " Invalid Parameter")
-            Me.DialogResult = Windows.Forms.DialogResult.None
             Exit Sub
         End If
         ' Accept_Param runs first because Check_Multi reads the StopMode, TrigMode and save_typ it
