@@ -310,9 +310,11 @@ Public Class FileTests
                        Assert.Equal({1.0, 17.0}, {child_property(idx).min_y, child_property(idx).sum_cts})
                        Assert.Equal({1, 4}, {child_property(idx).lo_limit, child_property(idx).up_limit})
                        ' Windows open up to index 16; the next one is refused and Phoenix runs on.
-                       Do While UBound(graphs) < 16
+                       ' Bounded, so that a refusal below index 16 fails the asserts below instead of looping.
+                       For n = 1 To 16
+                           If UBound(graphs) = 16 Then Exit For
                            Open(main, main.TSM_FileCalc, file)
-                       Loop
+                       Next
                        Open(main, main.TSM_FileCalc, file)
                        Assert.Contains(Ui.Boxes, Function(b) b.Contains("To open a new window first close other windows."))
                        Assert.Equal(16, UBound(graphs))
